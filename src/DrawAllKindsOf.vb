@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Public Class DrawAllKindsOf
 
     Shared Sub Main()
-        ' Blocks until the StrAnalysis window closes, then the program exits.
-        Application.Run(New StrAnalysis())
+        ' Blocks until the Start window, the program's main window, closes; then the program exits.
+        Application.Run(Start)
     End Sub
 
 End Class

@@ -385,7 +385,6 @@ Partial Class Graphic
         Me.tabResults.Controls.Add(Me.rdbResFzDz)
         Me.tabResults.Controls.Add(Me.rdbResFyDy)
         Me.tabResults.Controls.Add(Me.rdbResFxDx)
-        Me.tabResults.ImageKey = "(none)"
         Me.tabResults.ImeMode = System.Windows.Forms.ImeMode.NoControl
         Me.tabResults.Location = New System.Drawing.Point(4, 25)
         Me.tabResults.Name = "tabResults"

@@ -4,7 +4,7 @@ Imports System.Net.Http
 Public Class Program_Controls
 
     Private Shared Program_name As String = My.Settings.App_Name
-    Private Shared ReadOnly AppsJsonUrl As String = "https://updates.example/installation-files/apps.json"
+    Private Shared ReadOnly AppsJsonUrl As String = My.Settings.AppsJsonUrl
     Public Shared zalmeRo_Application_Manager As String = "C:\Program Files (x86)\zalmeRo\Application Manager\zalmeRo Application Manager.exe"
     Public Shared current_version_string As String = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Build
 

@@ -182,7 +182,7 @@ Partial Public Class StrAnalysis
     ''' at position 100,100 with width b and height h. The return value is always 1.
     ''' </summary>
     Function copytoexcel(ByVal b, ByVal h) As Object
-        Dim cout As Boolean
+        Dim cout As Bitmap
         cout = Graphic.graphicout
         Dim picpath1 As String = Graphic.picpath
         oXl.Sheets(2).Shapes.AddPicture(picpath1, False, True, 100, 100, b, h)

@@ -13,6 +13,11 @@ Partial Public Class Start
         Call uniax_upgrade_to_2_2()
     End Sub
 
+    Sub uniax_upgrade_to_1_9()
+        ' No layout change of its own: goes on to the 2.0 step.
+        Call uniax_upgrade_to_2_0()
+    End Sub
+
     Sub uniax_upgrade_to_3_5()
         txbStatus.AppendText(Environment.NewLine & "-->> Upgrading your INPUT file to current version...")
         statusStart.Text = "Upgrading... "

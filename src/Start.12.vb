@@ -145,6 +145,54 @@ Partial Public Class Start
         oXl.Sheets(Action_Type).Range("STATUS").Offset(2, 0).Value = "Last Analyzed : " & timenow
 
     End Sub
+
+    ''' <summary>
+    ''' Builds a Word document from the rows below SDP_ReportStart: col+0 a marker (0 or blank
+    ''' ends the list), col+1 "Heading 1".."Heading 9" or "Data Toggle", col+2 the heading text or
+    ''' the sheet name, col+3 the range address pasted as a picture. The document is saved next to
+    ''' the workbook.
+    ''' </summary>
+    Sub report_generation_program()
+        Dim Action_Type As String = input_sheet
+        statusStart.Text = "Analyzing..."
+
+        txbStatus.Text = "--------------->> Starting Up Report Generation <<---------------"
+        txbStatus.AppendText(Environment.NewLine & "NOTE: Do not Click on MS-Excel or MS-Word, Until the Program is working!!!!!")
+        txbStatus.AppendText(Environment.NewLine & "Start Time -->> " & TimeOfDay)
+        oXl.Sheets(Action_Type).Range("STATUS").Value = "ANALYSING"
+
+        Dim row_index As Integer = oXl.Sheets(Action_Type).Range("SDP_ReportStart").row
+        Dim col_index As Integer = oXl.Sheets(Action_Type).Range("SDP_ReportStart").Column
+        Dim wApp As New Word.Application
+        wDoc = wApp.Documents.Add()
+
+        Dim count As Integer = 1
+        With oXl.Sheets(Action_Type)
+            Do While .Cells(row_index + count, col_index).Value <> 0
+                Dim row_type As String = .Cells(row_index + count, col_index + 1).Value
+                Dim row_text As String = .Cells(row_index + count, col_index + 2).Value
+                If row_type = "Data Toggle" Then
+                    PasteRangeAsPicture(oXl, wDoc, row_text, .Cells(row_index + count, col_index + 3).Value)
+                Else
+                    wDoc.ActiveWindow.Selection.Style = row_type
+                    wDoc.ActiveWindow.Selection.TypeText(row_text)
+                End If
+                wDoc.ActiveWindow.Selection.TypeParagraph()
+                count = count + 1
+            Loop
+        End With
+
+        wDoc.SaveAs(Path.ChangeExtension(oWB.FullName, Nothing) & "-" & Action_Type & ".docx")
+        wApp.Visible = True
+
+        txbStatus.AppendText(Environment.NewLine & "-->> Report Successfully Generated")
+        txbStatus.AppendText(Environment.NewLine & "Completion Time -->> " & TimeOfDay)
+        statusStart.Text = "Completed..."
+        oXl.Visible = True
+        oXl.Sheets(Action_Type).Range("STATUS").Value = "DONE"
+        Dim timenow As String = Date.Now()
+        oXl.Sheets(Action_Type).Range("STATUS").Offset(2, 0).Value = "Last Analyzed : " & timenow
+    End Sub
 #End Region
 
 #Region "Common Functions"

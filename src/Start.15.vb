@@ -230,7 +230,7 @@ Partial Public Class Start
 
         ' IsOnline's Boolean passes through a String here and is converted back for the test.
         If network Then
-            If (TypeOf My.User.CurrentPrincipal Is Security.Principal.WindowsPrincipal) Then
+            If (TypeOf My.User.CurrentPrincipal Is Global.System.Security.Principal.WindowsPrincipal) Then
                 username = Split(My.User.Name, "\")(1)
             End If
 

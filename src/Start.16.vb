@@ -162,7 +162,7 @@ Partial Public Class Start
     End Sub
 
     Private Sub UpdateToolStrip_Click(sender As Object, e As EventArgs) Handles UpdateToolStrip.Click
-        UPDATE_Program()
+        Program_Controls.UPDATE_Program()
     End Sub
 
     ''' <summary>

@@ -7,7 +7,7 @@ Partial Public Class Start
     Inherits System.Windows.Forms.Form
 
     Public output_sheet As String
-    Private current_version_string As String
+    Private current_version_string As String = Program_Controls.current_version_string
 
     Private Sub Start_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 

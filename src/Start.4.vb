@@ -9,7 +9,7 @@ Imports REX = System.Text.RegularExpressions
 Partial Public Class Start
     Inherits System.Windows.Forms.Form
 
-    Private current_version As Double
+    Private current_version As Double = Val(My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor)
     Private analysisoption As String
     Private upgrade As Boolean
 

@@ -152,7 +152,7 @@ Partial Public Class StrAnalysis
                             element1(12) = T(i, 3) * loadvalue(4) + T(i, 6) * loadvalue(5) + T(i, 9) * loadvalue(6)
                         End If
                         'Transform local fef to global fef
-                        For l = 1 To 12
+                        For l As Integer = 1 To 12
                             For m = 1 To 12
                                 ' Kinitial times the imposed end displacements gives the member
                                 ' end forces from the settlement.

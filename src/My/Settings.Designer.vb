@@ -186,6 +186,15 @@ Namespace My
                 Me("App_Name") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://updates.example/installation-files/apps.json")>  _
+        Public ReadOnly Property AppsJsonUrl() As String
+            Get
+                Return CType(Me("AppsJsonUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

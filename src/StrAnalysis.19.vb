@@ -1,0 +1,4 @@
+Partial Public Class StrAnalysis
+    Sub INPUTDATA()
+    End Sub
+End Class

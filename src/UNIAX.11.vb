@@ -1,0 +1,6 @@
+Partial Public Class UNIAX
+    Sub sectionshow()
+    End Sub
+    Sub MMUratiocheck_display()
+    End Sub
+End Class
