@@ -108,7 +108,7 @@ Partial Public Class Start
         Dim row_indexo As Integer = oXl.Sheets(Action_Type).Range("N" & "EOutput").row
         Dim col_indexo As Integer = oXl.Sheets(Action_Type).Range("N" & "EOutput").Column
 
-        oXl.Range(oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 2), oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 10000)).ClearContents()
+        oXl.Range(oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 2), oXl.Sheets(Action_Type).Cells(row_indexo + 10000, col_indexo + 2)).ClearContents()
 
         Dim count As Integer
         count = 0
