@@ -249,11 +249,11 @@ Partial Public Class Start
 
             ' Only the range and sheet obtained here are released; the caller's application and
             ' document objects are left alive.
-            If xlRng IsNot Nothing Then
+            If xlRng IsNot Nothing AndAlso Marshal.IsComObject(xlRng) Then
                 Marshal.FinalReleaseComObject(xlRng)
             End If
 
-            If xlWS IsNot Nothing Then
+            If xlWS IsNot Nothing AndAlso Marshal.IsComObject(xlWS) Then
                 Marshal.FinalReleaseComObject(xlWS)
             End If
         End Try

@@ -39,7 +39,7 @@ Public Class ProfileTendonTests
 
     ' Tendon Data.xlsx: T1 (table P1, 2 tendons, mirrored as T1_M) from node 1, T2 (table P2) from
     ' node 2 at X 5 m; OUTPUT column A receives the text.
-    Private Shared Function RunTendons(d As Dialogs, Optional change As Action(Of Object) = Nothing) As List(Of String)
+    Private Shared Function RunTendons(Optional change As Action(Of Object) = Nothing) As List(Of String)
         Dim start = Workbooks.OpenInStart(Workbooks.CopyOfSample("Tendon Data.xlsx"))
         If change IsNot Nothing Then change(start.oXl.Sheets("INPUT"))
         start.tendon_data_generation_program()
@@ -50,7 +50,7 @@ Public Class ProfileTendonTests
     <Fact>
     Public Sub Tendon_template_writes_profiles_mirrored_copy_and_prestress()
         Using d As New Dialogs()
-            Dim lines = RunTendons(d)
+            Dim lines = RunTendons()
             Assert.Equal("*TDN-PROFILE   ; Tendon Profile", lines(0))
             Assert.Equal({" Name = T1, TDN-19,1to4, 0, 0, SPLINE, 3D", "  WEB, USER, 0, 0, Yes, 1", "  ELEMENT, End-I, 1, I-J", "  0, YES, 0, 0",
                           "  0, 1.5, 1.2, NO, 0, 0, 0", "  10, 1.5, 0.3, NO, 0, 0, 0", "  20, 1.5, 1.2, NO, 0, 0, 0"}, lines.GetRange(17, 7))
@@ -69,7 +69,7 @@ Public Class ProfileTendonTests
     <Fact>
     Public Sub Without_mirroring_a_pair_is_one_tendon_of_2_and_no_prefixed_copy()
         Using d As New Dialogs()
-            Dim lines = RunTendons(d, Sub(s) s.Range("SDP_Tendon_Mirror").Value = "No")
+            Dim lines = RunTendons(Sub(s) s.Range("SDP_Tendon_Mirror").Value = "No")
             Assert.Equal("  WEB, USER, 0, 0, Yes, 2", lines(18))
             Assert.DoesNotContain(lines, Function(l) l IsNot Nothing AndAlso l.Contains("T1_M"))
         End Using
@@ -78,7 +78,7 @@ Public Class ProfileTendonTests
     <Fact>
     Public Sub A_tendon_whose_table_is_missing_is_reported_and_gets_no_profile()
         Using d As New Dialogs()
-            Dim lines = RunTendons(d, Sub(s) s.Range("E19").Value = "P9")
+            Dim lines = RunTendons(Sub(s) s.Range("E19").Value = "P9")
             Assert.Contains(d.Shown, Function(s) s.EndsWith("Tendon Not Found : P9. Please check."))
             Assert.DoesNotContain(lines, Function(l) l IsNot Nothing AndAlso l.StartsWith(" Name = T2"))
             Assert.Contains(" T2, STRESS, Begin, 1395000, 0, 1, PS", lines)
