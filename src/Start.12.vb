@@ -108,7 +108,7 @@ Partial Public Class Start
         Dim row_indexo As Integer = oXl.Sheets(Action_Type).Range("N" & "EOutput").row
         Dim col_indexo As Integer = oXl.Sheets(Action_Type).Range("N" & "EOutput").Column
 
-        oXl.Range(oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 2), oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 10000)).ClearContents()
+        oXl.Range(oXl.Sheets(Action_Type).Cells(row_indexo, col_indexo + 2), oXl.Sheets(Action_Type).Cells(row_indexo + 10000, col_indexo + 2)).ClearContents()
 
         Dim count As Integer
         count = 0
@@ -249,11 +249,11 @@ Partial Public Class Start
 
             ' Only the range and sheet obtained here are released; the caller's application and
             ' document objects are left alive.
-            If xlRng IsNot Nothing Then
+            If xlRng IsNot Nothing AndAlso Marshal.IsComObject(xlRng) Then
                 Marshal.FinalReleaseComObject(xlRng)
             End If
 
-            If xlWS IsNot Nothing Then
+            If xlWS IsNot Nothing AndAlso Marshal.IsComObject(xlWS) Then
                 Marshal.FinalReleaseComObject(xlWS)
             End If
         End Try
