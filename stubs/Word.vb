@@ -87,7 +87,7 @@ Namespace Microsoft.Office.Interop.Word
             Dim picture = Excel.Application.PictureClipboard
             If picture Is Nothing Then Throw New InvalidOperationException("The clipboard is empty.")
             doc.InlineShapes.Add(picture)
-            doc.Paragraphs.Insert(doc.Paragraphs.Count - 1, New Paragraph With {.Style = Current.Style, .Picture = picture})
+            Current.Picture = picture
         End Sub
     End Class
 
