@@ -225,7 +225,7 @@ Public Class Helper
                             ' not down.
                             arcpointcounter = theta / deltathetaa
                             deltathetaa = theta / (arcpointcounter + 1)
-                            If StrComp(an_arc_id, "CLOCKWISE") = 0 And thetaa < 0 Then
+                            If StrComp(an_arc_id, "CLOCKWISE") = 0 Then
                                 deltathetaa = -deltathetaa
                             End If
                             Dim newrotga As Double
@@ -354,7 +354,7 @@ Public Class Helper
                             deltathetaa = Math.Min(Math.Min((5 * mathpi / 180), theta / 5), 0.1 / R)
                             arcpointcounter = theta / deltathetaa
                             deltathetaa = theta / (arcpointcounter + 1)
-                            If StrComp(an_arc_id, "CLOCKWISE") = 0 And thetaa < 0 Then
+                            If StrComp(an_arc_id, "CLOCKWISE") = 0 Then
                                 deltathetaa = -deltathetaa
                             End If
                             Dim newrotga As Double
