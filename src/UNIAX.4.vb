@@ -33,8 +33,8 @@ Partial Public Class UNIAX
         If Use_PTyesno = "Yes" Then
             Start.txbStatus.AppendText(Environment.NewLine & "-->> Reading Prestressing Details")
             Jacking_Stress = oXl.Sheets(sheet1).Range("SDPBi_JackStress").Value
-            Prestress_input()
         End If
+        Prestress_input()
         If EndAnalysis = "Exit" Then Exit Sub
         Dim filer As String = oXl.Sheets(sheet1).Range("SDPBi_importdxf").Value
         ' A relative DXF name is joined to the workbook folder and then handled as an ordinary

@@ -61,9 +61,9 @@ Partial Public Class UNIAX
             Tnoi = 1
             ' Each tendon takes a 5-row block starting 6 rows below the header row. Row 0 in
             ' column k is the label, and an empty label ends the list. Rows 1 to 4 are area, loss
-            ' fraction and two coordinates.
+            ' fraction and two coordinates. Tendons are read only when SDPBi_PTUse is "Yes".
             storelo = oXl.Sheets(sheet1).Cells(j + (tendonrow - 1) * 5 + rowoffset + iniPTcurve, k).Value
-            While storelo <> ""
+            While storelo <> "" And Use_PTyesno = "Yes"
                 iniPTcurve = 1
                 varying_iniPTcoord(i + 1, iniPTcurve, Tnoi) = oXl.Sheets(sheet1).Cells(j + (tendonrow - 1) * 5 + rowoffset + iniPTcurve, k + i + 1).Value / 1000000
                 ' A zero-area tendon is skipped without advancing Tnoi, so the next tendon reuses
