@@ -586,12 +586,12 @@ Partial Public Class UNIAX
         ' Path.
         book_name = System.IO.Path.Combine(oXl.ActiveWorkbook.Name)
         sheet_calculations = Start.input_sheet
-        filename = System.IO.Path.Combine(oXl.ActiveWorkbook.Path & "\" & book_name & "-" & sheet_calculations & "-" & y & ".bmp")
+        filename = System.IO.Path.Combine(oXl.ActiveWorkbook.Path, book_name & "-" & sheet_calculations & "-" & y & ".bmp")
         ' Dir returns "" when no file matches. The counter rises to the first free number, so
         ' earlier charts are never overwritten.
         Do Until Dir(filename) = ""
             y = y + 1
-            filename = System.IO.Path.Combine(oXl.ActiveWorkbook.Path & "\" & book_name & "-" & sheet_calculations & "-" & y & ".bmp")
+            filename = System.IO.Path.Combine(oXl.ActiveWorkbook.Path, book_name & "-" & sheet_calculations & "-" & y & ".bmp")
         Loop
 
         ' The file must exist before the sheet insert below, which reads it, and before any
