@@ -94,7 +94,8 @@ Public Class Graphic
     ''' </summary>
     Dim maxpx As Double, maxpy As Double, minpx As Double, minpy As Double
     ''' <summary>
-    ''' Pan offsets in projected units, added before magnification.
+    ''' Pan offsets in projected units, added before magnification. They also bring the smallest
+    ''' projected x and y to 0, which the drawing's centring on half the span takes for granted.
     ''' </summary>
     Dim shiftx As Double, shifty As Double
     ''' <summary>
@@ -590,7 +591,9 @@ Public Class Graphic
         ' ReDim zeroes the array. If displacementdiagdisp matches no case, as right after chbDisp
         ' is ticked, every row stays at 0.
         ReDim displacednodes(StrAnalysis.maxnodeno, 3)
-        Select Case displacementdiagdisp
+        ' displacements() holds load cases only, so a combination's nodes keep their places.
+        If loadcasetodisp > 1000 Then displacednodes = StrAnalysis.node.Clone()
+        Select Case If(loadcasetodisp > 1000, "", displacementdiagdisp)
             Case "Dx"
                 For i = 1 To StrAnalysis.maxnodeno
                     j = 1
@@ -787,7 +790,7 @@ Public Class Graphic
         Next
         ' ************** displacements and rotation value pointing *************************
 
-        If labeldisp = "Yes" Then
+        If labeldisp = "Yes" And loadcasetodisp < 1001 Then
             ' Labels show the magnitude of the selected components at each deformed node, rounded
             ' to 4 decimals. The sign is lost, and outscale does not affect the value.
             Dim dispx, dispy, dispz, absdisp As Double
@@ -1088,13 +1091,13 @@ Public Class Graphic
         ' graphicout refers to the same bitmap.
         backBmp = PictureBox1.Image
         graphicout = backBmp
-        picpath = StrAnalysis.path & "\" & "Snapshot-" & CStr(i) & ".bmp"
+        picpath = StrAnalysis.path & IO.Path.DirectorySeparatorChar & "Snapshot-" & CStr(i) & ".bmp"
 
         ' Dir returns "" when nothing matches. With Snapshot-1.bmp and Snapshot-2.bmp present,
         ' Snapshot-3.bmp is written.
         While Dir(picpath) <> ""
             i = i + 1
-            picpath = StrAnalysis.path & "\" & "Snapshot-" & CStr(i) & ".bmp"
+            picpath = StrAnalysis.path & IO.Path.DirectorySeparatorChar & "Snapshot-" & CStr(i) & ".bmp"
         End While
         backBmp.Save(picpath, Imaging.ImageFormat.Bmp)
         StrAnalysis.copytoexcel(picb, pich)
@@ -1105,7 +1108,7 @@ Public Class Graphic
     ''' recomputes the projection, then draws. Every handler ends here.
     ''' </summary>
     Sub freshdraw()
-        ' Each pan step moves the view by 1% of the projected span. With span 20 and
+        ' Each pan step moves the view by 1% of the projected span. With span 20, minpx 0 and
         ' Hsizescrollbar at 10: Posx = -10 and shiftx = -2.
         Dim Posx As Integer = -1 * Hsizescrollbar.Value
         Dim Posy As Integer = -1 * VsizeScrollBar.Value
@@ -1168,15 +1171,15 @@ Public Class Graphic
         ' since both use the extents and initialmagnifier those routines compute.
         If chbDisp.Checked = False Then
             modelling()
-            shiftx = (maxpx - minpx) / 100 * Posx
-            shifty = (maxpy - minpy) / 100 * Posy
+            shiftx = (maxpx - minpx) / 100 * Posx - minpx
+            shifty = (maxpy - minpy) / 100 * Posy + minpy
             magnifier = initialmagnifier * zoomval
             drawmodel()
             Exit Sub
         Else
             displacementnodecalculations()
-            shiftx = (maxpx - minpx) / 100 * Posx
-            shifty = (maxpy - minpy) / 100 * Posy
+            shiftx = (maxpx - minpx) / 100 * Posx - minpx
+            shifty = (maxpy - minpy) / 100 * Posy + minpy
             magnifier = initialmagnifier * zoomval
             drawmodelfordisplacements()
         End If
@@ -1323,14 +1326,14 @@ Public Class Graphic
             gbCaseno.Visible = False
             Dim ArrList1 As New ArrayList
             Dim i As Integer
-            ' Load cases are listed from 1 and combinations from 1001. Every parser treats numbers
-            ' above 1000 as combinations, so load case numbers must stay below 1001.
+            ' Load cases are listed from 1 and combinations by their own numbers. Every parser treats
+            ' numbers above 1000 as combinations, so load case numbers must stay below 1001.
             For i = 1 To StrAnalysis.maximumloadcasenos
                 ArrList1.Add(i.ToString + " -(LC)- " + StrAnalysis.loadcasenames(i))
             Next
             If StrAnalysis.maxnoofcomb <> 0 Then
-                For i = 1001 To 1000 + StrAnalysis.maxnoofcomb
-                    ArrList1.Add(i.ToString + " -(CB)- " + StrAnalysis.combname(i - 1000))
+                For i = 1 To StrAnalysis.maxnoofcomb
+                    ArrList1.Add(StrAnalysis.combindexno(i).ToString + " -(CB)- " + StrAnalysis.combname(i))
                 Next
             End If
             cmbSelectcase.Items.Clear()
@@ -1603,8 +1606,8 @@ Public Class Graphic
                 ArrList1.Add(i.ToString + " -(LC)- " + StrAnalysis.loadcasenames(i))
             Next
             If StrAnalysis.maxnoofcomb <> 0 Then
-                For i = 1001 To 1000 + StrAnalysis.maxnoofcomb
-                    ArrList1.Add(i.ToString + " -(CB)- " + StrAnalysis.combname(i - 1000))
+                For i = 1 To StrAnalysis.maxnoofcomb
+                    ArrList1.Add(StrAnalysis.combindexno(i).ToString + " -(CB)- " + StrAnalysis.combname(i))
                 Next
             End If
             cmbSelectcase.Items.Clear()

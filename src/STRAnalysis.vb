@@ -118,7 +118,7 @@ Partial Public Class StrAnalysis
     Private maxminname(12) As String
     Private maxmindisp(12) As String
     Private maxminreac(12) As String
-    Private combindexno(1000) As Integer
+    Public combindexno(1000) As Integer
     Public combinvindex(5000) As Integer
 
 
@@ -171,8 +171,7 @@ Partial Public Class StrAnalysis
         license_str_check()
 
         If verify = "Fine" Then
-            Dim gp As New Graphic
-            gp.Show()
+            Graphic.Show()
         End If
 
     End Sub
