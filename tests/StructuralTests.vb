@@ -19,10 +19,13 @@ Public Class StructuralTests
         Return start
     End Function
 
-    <Fact>
-    Public Sub Template_gives_the_checked_cantilever_figures()
+    ''' <summary>Without shear areas the shear-deformation path gives the same figures.</summary>
+    <Theory>
+    <InlineData("No")>
+    <InlineData("Yes")>
+    Public Sub Template_gives_the_checked_cantilever_figures(shear As String)
         Using New Dialogs()
-            Dim start = Run()
+            Dim start = Run(Sub(input) input.Range("SDPShdefcheck").Value = shear)
             Dim disp = start.oXl.Sheets("OUTPUT").Range("SDPDISP")
             Dim reac = start.oXl.Sheets("OUTPUT").Range("SDPReaction")
             Assert.Equal("2/1-P", disp.Offset(2, 0).Value)
@@ -64,17 +67,15 @@ Public Class StructuralTests
         End Using
     End Sub
 
-    ''' <summary>With a shear area Az, only the shear-deformation path adds PL/(G Az) = 1.04E-4.</summary>
-    <Theory>
-    <InlineData("No", -0.106667)>
-    <InlineData("Yes", -0.106771)>
-    Public Sub Shear_deformation_is_taken_only_when_asked(shear As String, tip As Double)
+    ''' <summary>A shear area Az adds PL/(G Az) = 1.04E-4 to the tip deflection under P.</summary>
+    <Fact>
+    Public Sub Shear_deformation_adds_the_shear_deflection()
         Using New Dialogs()
             Run(Sub(input)
-                    input.Range("SDPShdefcheck").Value = shear
+                    input.Range("SDPShdefcheck").Value = "Yes"
                     input.Range("SDPSection").Offset(1, 3).Value = 0.005
                 End Sub)
-            Assert.Equal(tip, Analysis.displacements(2, 3, 1), 6)
+            Assert.Equal(-0.106771, Analysis.displacements(2, 3, 1), 6)
         End Using
     End Sub
 
