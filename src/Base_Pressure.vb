@@ -1010,8 +1010,8 @@ Partial Public Class Base_Pressure
             inixu = -1 * bb
             areacheck = 0
 
-            Dim p, q As Double
             Do Until inixu < NA
+                Dim p, q As Double
                 ' More than 0.5 below the lowest vertex the area is taken as zero without scanning
                 ' the outline. This keeps the many empty slices of a deep NA cheap.
                 If inixu >= aynlimit - 0.5 Then

@@ -279,11 +279,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ''' <summary>A defined name (this sheet's first, then the workbook's), an A1 address, or the
-        ''' rectangle between two cells.</summary>
+        ''' rectangle between two cells (on the first cell's sheet, as Application.Range gives).</summary>
         Public Function Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Range
             If Cell2 IsNot Nothing Then
                 Dim a As Range = If(TypeOf Cell1 Is Range, Cell1, Range(Cell1)), b As Range = If(TypeOf Cell2 Is Range, Cell2, Range(Cell2))
-                Return New Range(Me, Math.Min(a.Row, b.Row), Math.Min(a.Column, b.Column), Math.Max(a.LastRow, b.LastRow), Math.Max(a.LastColumn, b.LastColumn))
+                Return New Range(a.Worksheet, Math.Min(a.Row, b.Row), Math.Min(a.Column, b.Column), Math.Max(a.LastRow, b.LastRow), Math.Max(a.LastColumn, b.LastColumn))
             End If
             Dim text As String = CStr(Cell1)
             Dim found As IXLDefinedName = Nothing
