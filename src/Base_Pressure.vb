@@ -1679,13 +1679,13 @@ Partial Public Class Base_Pressure
         For xStep = 1 To nextcoord(0, 0) - 1
             A11 = nextcoord(xStep, 2)
             A21 = nextcoord(xStep + 1, 2)
-            If slice_mid_pt <= A11 And slice_mid_pt > A21 Then
+            If slice_mid_pt < A11 And slice_mid_pt > A21 Then
                 D1 = nextcoord(xStep, 1)
                 D2 = nextcoord(xStep + 1, 1)
                 arrayPts(k) = D1 + (D2 - D1) * ((slice_mid_pt - A11) / (A21 - A11))
                 k = k + 1
             End If
-            If slice_mid_pt > A11 And slice_mid_pt <= A21 Then
+            If slice_mid_pt > A11 And slice_mid_pt < A21 Then
                 D1 = nextcoord(xStep, 1)
                 D2 = nextcoord(xStep + 1, 1)
                 arrayPts(k) = D1 + (D2 - D1) * ((slice_mid_pt - A11) / (A21 - A11))
@@ -2113,10 +2113,10 @@ Partial Public Class Base_Pressure
         Dim sheetName As String = Start.input_sheet
         ' The name joins the workbook name (with extension), the sheet and a counter, in the
         ' workbook's folder. The counter rises until Dir finds no such file.
-        strPath = oXl.ActiveWorkbook.Path & "\" & fileName & "-" & sheetName & "-" & count & ".bmp"
+        strPath = oXl.ActiveWorkbook.Path & IO.Path.DirectorySeparatorChar & fileName & "-" & sheetName & "-" & count & ".bmp"
         Do While Dir(strPath) <> ""
             count = count + 1
-            strPath = oXl.ActiveWorkbook.Path & "\" & fileName & "-" & sheetName & "-" & count & ".bmp"
+            strPath = oXl.ActiveWorkbook.Path & IO.Path.DirectorySeparatorChar & fileName & "-" & sheetName & "-" & count & ".bmp"
         Loop
         ' The file is written even when folder saving is off, because AddPicture reads from a
         ' path; it is deleted below after use.
