@@ -2113,10 +2113,10 @@ Partial Public Class Base_Pressure
         Dim sheetName As String = Start.input_sheet
         ' The name joins the workbook name (with extension), the sheet and a counter, in the
         ' workbook's folder. The counter rises until Dir finds no such file.
-        strPath = oXl.ActiveWorkbook.Path & IO.Path.DirectorySeparatorChar & fileName & "-" & sheetName & "-" & count & ".bmp"
+        strPath = IO.Path.Combine(oXl.ActiveWorkbook.Path, fileName & "-" & sheetName & "-" & count & ".bmp")
         Do While Dir(strPath) <> ""
             count = count + 1
-            strPath = oXl.ActiveWorkbook.Path & IO.Path.DirectorySeparatorChar & fileName & "-" & sheetName & "-" & count & ".bmp"
+            strPath = IO.Path.Combine(oXl.ActiveWorkbook.Path, fileName & "-" & sheetName & "-" & count & ".bmp")
         Loop
         ' The file is written even when folder saving is off, because AddPicture reads from a
         ' path; it is deleted below after use.
