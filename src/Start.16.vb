@@ -268,9 +268,9 @@ Partial Public Class Start
             Exit Sub
         End If
 
-        ' CodeBase is a file URI, so its directory is converted back to a local path through
-        ' Uri.LocalPath. The Samples folder is looked for next to the running assembly.
-        pathstring = Path.GetDirectoryName(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath)
+        ' CodeBase is a file URI, so it is converted back to a local path through Uri.LocalPath.
+        ' The Samples folder is looked for in the parent of the running assembly's folder.
+        pathstring = Path.GetDirectoryName(Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath))
 
         pathstring = pathstring + "\Samples" + "\"
 
@@ -348,9 +348,9 @@ Partial Public Class Start
         End If
 
         If open_ok = False Then
-            ' The stored type has to begin with the menu name. For example, "BIAXIAL ANALYSIS v2"
-            ' matches the "BIAXIAL ANALYSIS" item.
-            If analysisoption.StartsWith(sItem) = False Then
+            ' The stored type has to begin with the menu name, in any case. For example,
+            ' "Profile Interpolation v5.3" matches the "PROFILE INTERPOLATION" item.
+            If analysisoption.StartsWith(sItem, StringComparison.OrdinalIgnoreCase) = False Then
                 open_ok = True
             End If
         End If

@@ -153,6 +153,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
 
             End If
             license_biax_check()
@@ -179,6 +181,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
             license_base_pressure_check()
             If verify = "Fine" Then Base_Pressure.Designstart()
@@ -212,6 +216,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
 
             license_uniax_check()
@@ -235,6 +241,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
             license_str_check()
             If verify = "Fine" Then StrAnalysis.Structuralanalysisvbnet()
@@ -258,6 +266,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
             license_profile_check()
             If verify = "Fine" Then vertical_profile()
@@ -284,6 +294,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
             license_report_gen_check()
             If verify = "Fine" Then report_generation_program()
@@ -306,6 +318,8 @@ Partial Public Class Start
                 Me.Select()
                 input_sheet = Nothing
                 closefilewithoutsave()
+                Me.Cursor = Cursors.Default
+                Exit Sub
             End If
             license_tendon_data_gen_check()
             If verify = "Fine" Then tendon_data_generation_program()

@@ -267,7 +267,7 @@ Partial Public Class Start
             oXl.Sheets(output_sheet).Rows(r - 2).insert(shift:=Excel.XlInsertShiftDirection.xlShiftDown)
 
             'the following is to copy the existing file and use it as a reference point
-            dummy = Path.GetDirectoryName(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.CodeBase)).LocalPath) & "\Samples\"
+            dummy = Path.GetDirectoryName(Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly.CodeBase).LocalPath)) & "\Samples\"
             ' GetDirectoryName is applied twice, so dummy is the Samples folder in the parent of
             ' the assembly's folder. CodeBase is a URI, hence the Uri.LocalPath step. Dir returns
             ' the first matching file name, or "" when none exists.

@@ -32,6 +32,12 @@ Public Module TheProgram
         Dim info = GetType(Microsoft.VisualBasic.ApplicationServices.ApplicationBase).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(f) f.FieldType Is GetType(Microsoft.VisualBasic.ApplicationServices.AssemblyInfo))
         info.SetValue(Struct_Assist.My.MyProject.Application, New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(GetType(Struct_Assist.Start).Assembly))
         Struct_Assist.My.MySettings.Default.Updatecheck = Today
+        Struct_Assist.My.MySettings.Default("AppsJsonUrl") = UpdateUrl & "apps.json"
+        ' Mono's settings provider saves every user setting never set in this run as empty (App_Name
+        ' "" in the next run); set to their own values, a Save by the code keeps them.
+        For Each setting As Configuration.SettingsProperty In Struct_Assist.My.MySettings.Default.Properties
+            Struct_Assist.My.MySettings.Default(setting.Name) = Struct_Assist.My.MySettings.Default(setting.Name)
+        Next
     End Sub
 
     ''' <summary>Start's default instance, the one every module reaches.</summary>
@@ -40,6 +46,21 @@ Public Module TheProgram
             Return Struct_Assist.My.MyProject.Forms.Start
         End Get
     End Property
+
+    ''' <summary>
+    ''' The update server's address on a free port of 127.0.0.1, which AppsJsonUrl points at (as
+    ''' ./start does) before Program_Controls first reads it. A test serves apps.json there with
+    ''' UpdateServer.Serve.
+    ''' </summary>
+    Public ReadOnly UpdateUrl As String = FreeLoopbackUrl()
+
+    Private Function FreeLoopbackUrl() As String
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Return "http://127.0.0.1:" & port & "/"
+    End Function
 End Module
 
 ''' <summary>
