@@ -33,11 +33,6 @@ Public Module TheProgram
         info.SetValue(Struct_Assist.My.MyProject.Application, New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(GetType(Struct_Assist.Start).Assembly))
         Struct_Assist.My.MySettings.Default.Updatecheck = Today
         Struct_Assist.My.MySettings.Default("AppsJsonUrl") = UpdateUrl & "apps.json"
-        ' Mono's settings provider saves every user setting never set in this run as empty (App_Name
-        ' "" in the next run); set to their own values, a Save by the code keeps them.
-        For Each setting As Configuration.SettingsProperty In Struct_Assist.My.MySettings.Default.Properties
-            Struct_Assist.My.MySettings.Default(setting.Name) = Struct_Assist.My.MySettings.Default(setting.Name)
-        Next
     End Sub
 
     ''' <summary>Start's default instance, the one every module reaches.</summary>
