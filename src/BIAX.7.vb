@@ -158,7 +158,7 @@ Partial Public Class BIAX
                     ' without a factor the divisor is 1.
                     .Cells(row_count + 12, col_count + n).Value = PMMuratio / resistancefactor
 
-                    If PMMuratio <= 1 Then
+                    If PMMuratio / resistancefactor <= 1 Then
                         .Cells(row_count + 13, col_count + n).Value = "<=1, OK"
                         ' ColorIndex 1 is black and 3 is red in Excel's default palette.
                         .Cells(row_count + 13, col_count + n).Font.ColorIndex = 1

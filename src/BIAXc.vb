@@ -279,12 +279,12 @@ Partial Public Class BIAX
         bookname = oXl.ActiveWorkbook.Name
         Dim inputsheet As String
         inputsheet = Start.input_sheet
-        filepath1 = oXl.ActiveWorkbook.Path & "\" & bookname & "-" & inputsheet & "-" & valu & ".bmp"
+        filepath1 = IO.Path.Combine(oXl.ActiveWorkbook.Path, bookname & "-" & inputsheet & "-" & valu & ".bmp")
         ' Dir returns an empty string when no file matches, so the counter stops at the first
         ' unused number; the name ends in -3 when -1 and -2 already exist.
         Do While Dir(filepath1) <> ""
             valu = valu + 1
-            filepath1 = oXl.ActiveWorkbook.Path & "\" & bookname & "-" & inputsheet & "-" & valu & ".bmp"
+            filepath1 = IO.Path.Combine(oXl.ActiveWorkbook.Path, bookname & "-" & inputsheet & "-" & valu & ".bmp")
         Loop
         bmp.Save(filepath1, ImageFormat.Bmp)
 
