@@ -15,6 +15,7 @@ Public Class DxfForm1Tests
 
     <Fact>
     Public Sub Import_reads_outline_opening_and_bars_with_semicircles_on_their_sides()
+        Dim start = TheProgram.Start ' the import writes its status there
         Dim file = Workbooks.CopyOfSample("Section.dxf")
         Using d As New Dialogs()
             For Each flipped In {False, True}
