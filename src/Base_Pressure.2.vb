@@ -12,9 +12,8 @@ Partial Public Class Base_Pressure
     End Sub
     ''' <summary>
     ''' Cross-section view: the outline from coord (metres, y up, top vertex at the origin as on
-    ''' the OUTPUT sheet) with its vertex numbers, the centroid and the area. At magnifier 0 the
-    ''' section spans half the picture; the zoom state then scales it by 1/(overall_magnifier + 1)
-    ''' about focus_point.
+    ''' the OUTPUT sheet) with its vertex numbers, the centroid and the area. Unzoomed the section
+    ''' spans half the picture; the zoom then draws (pixel - crop) * magnifier.
     ''' </summary>
     Sub Sectionshow()
         Dim bm As New Bitmap(PictureBox1.Width, PictureBox1.Height)
@@ -31,11 +30,12 @@ Partial Public Class Base_Pressure
             ymin = Math.Min(coord(i, 2), ymin)
             ymax = Math.Max(coord(i, 2), ymax)
         Next
-        ' Pixels per metre at magnifier 0.
-        magnifier = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
+        ' Pixels per metre unzoomed.
+        Dim fit As Double = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
+        zoom_state()
         Dim toscreen = Function(x As Double, y As Double) New PointF(
-            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * magnifier - focus_point.X) / (overall_magnifier + 1) + Bpic * 0.5,
-            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * magnifier - focus_point.Y) / (overall_magnifier + 1) + Hpic * 0.5)
+            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * fit - crop_X) * magnifier,
+            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * fit - crop_Y) * magnifier)
 
         ' One polygon through every point: with a void, its bridge edge is drawn too, and the
         ' alternate fill leaves the void empty.
@@ -90,10 +90,11 @@ Partial Public Class Base_Pressure
             ymin = Math.Min(coord(i, 2), ymin)
             ymax = Math.Max(coord(i, 2), ymax)
         Next
-        magnifier = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
+        Dim fit As Double = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
+        zoom_state()
         Dim toscreen = Function(x As Double, y As Double) New PointF(
-            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * magnifier - focus_point.X) / (overall_magnifier + 1) + Bpic * 0.5,
-            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * magnifier - focus_point.Y) / (overall_magnifier + 1) + Hpic * 0.5)
+            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * fit - crop_X) * magnifier,
+            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * fit - crop_Y) * magnifier)
 
         Dim pts(coord(0, 0) - 1) As PointF
         For i = 1 To coord(0, 0)
@@ -142,5 +143,21 @@ Partial Public Class Base_Pressure
         PictureBox1.Image = bm
         old_modifier = overall_magnifier
         prevent_scrolling = False
+    End Sub
+    ''' <summary>
+    ''' Zoom state of a view, as BIAX keeps it. A click without a box leaves the zoom as it was.
+    ''' After a mouse handler (scrolling) focus_point is the middle of the view in unzoomed pixels:
+    ''' the crop is taken from it and it is handed back divided by the zoom, as the handlers read it.
+    ''' </summary>
+    Sub zoom_state()
+        If overall_magnifier <= -1 Then overall_magnifier = old_modifier
+        If scrolling = True Then
+            crop_X = focus_point.X - Bpic * 0.5 * (overall_magnifier + 1)
+            crop_Y = focus_point.Y - Hpic * 0.5 * (overall_magnifier + 1)
+            focus_point.X = focus_point.X / (overall_magnifier + 1)
+            focus_point.Y = focus_point.Y / (overall_magnifier + 1)
+            scrolling = False
+        End If
+        magnifier = 1 / (overall_magnifier + 1)
     End Sub
 End Class

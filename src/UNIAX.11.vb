@@ -62,7 +62,7 @@ Partial Public Class UNIAX
 
         ' The section sits right of centre, leaving the left for the text.
         fit_section(nextcoord, 0.5)
-        crop_X = crop_X - Bpic * 0.1 / magnifier
+        fit(1) = fit(1) - Bpic * 0.1 / fit(0)
 
         If zone(0, 0) > 2 Then
             Dim zonepoints(zone(0, 0) - 1) As PointF
@@ -128,8 +128,13 @@ Partial Public Class UNIAX
     End Sub
 
     ''' <summary>
-    ''' Sets magnifier (pixels per metre) and the centre crop_X, crop_Y so that points 1 to
-    ''' pts(0, 0) span the given share of the picture width, or 80% of its height if that is less.
+    ''' Pixels per metre, and the section point put at the middle of the picture, from fit_section.
+    ''' </summary>
+    Dim fit(2) As Double
+
+    ''' <summary>
+    ''' Sets the fit so that points 1 to pts(0, 0) span the given share of the picture width, or
+    ''' 80% of its height if that is less, then the zoom state as BIAX keeps it.
     ''' </summary>
     Sub fit_section(ByVal pts(,) As Double, ByVal share As Double)
         Dim i As Integer
@@ -145,25 +150,38 @@ Partial Public Class UNIAX
         Next
         Hpic = PictureBox1.Height
         Bpic = PictureBox1.Width
-        magnifier = Math.Min(Bpic * share / (xmax - xmin), Hpic * 0.8 / (ymax - ymin))
-        crop_X = (xmin + xmax) / 2
-        crop_Y = (ymin + ymax) / 2
+        fit(0) = Math.Min(Bpic * share / (xmax - xmin), Hpic * 0.8 / (ymax - ymin))
+        fit(1) = (xmin + xmax) / 2
+        fit(2) = (ymin + ymax) / 2
+
+        ' A click without a box leaves the zoom as it was. After a mouse handler (scrolling)
+        ' focus_point is the middle of the view in unzoomed pixels: the crop is taken from it and
+        ' it is handed back divided by the zoom, as the handlers read it.
+        If overall_magnifier <= -1 Then overall_magnifier = old_modifier
+        If scrolling Then
+            crop_X = focus_point.X - Bpic * 0.5 * (overall_magnifier + 1)
+            crop_Y = focus_point.Y - Hpic * 0.5 * (overall_magnifier + 1)
+            focus_point.X = focus_point.X / (overall_magnifier + 1)
+            focus_point.Y = focus_point.Y / (overall_magnifier + 1)
+            scrolling = False
+        End If
+        magnifier = 1 / (overall_magnifier + 1)
     End Sub
 
     ''' <summary>
-    ''' Section metres (y up) to picture pixels: the fitted view about crop_X, crop_Y, then the
-    ''' zoom, screen = (base - focus_point) / (overall_magnifier + 1) + centre.
+    ''' Section metres (y up) to picture pixels: the fitted view, then the zoom,
+    ''' screen = (base - crop) * magnifier.
     ''' </summary>
     Function section_point(ByVal x As Double, ByVal y As Double) As PointF
-        Return New PointF((Bpic * 0.5 + (x - crop_X) * magnifier - focus_point.X) / (overall_magnifier + 1) + Bpic * 0.5, _
-                          (Hpic * 0.5 - (y - crop_Y) * magnifier - focus_point.Y) / (overall_magnifier + 1) + Hpic * 0.5)
+        Return New PointF((Bpic * 0.5 + (x - fit(1)) * fit(0) - crop_X) * magnifier, _
+                          (Hpic * 0.5 - (y - fit(2)) * fit(0) - crop_Y) * magnifier)
     End Function
 
     ''' <summary>
     ''' A circle of diameter dia (metres) at x, y, at least 4 pixels across.
     ''' </summary>
     Sub draw_circle(ByVal graph As Graphics, ByVal pen As Pen, ByVal x As Double, ByVal y As Double, ByVal dia As Double)
-        Dim d As Single = Math.Max(dia * magnifier / (overall_magnifier + 1), 4)
+        Dim d As Single = Math.Max(dia * fit(0) * magnifier, 4)
         Dim centre As PointF = section_point(x, y)
         graph.DrawEllipse(pen, centre.X - d / 2, centre.Y - d / 2, d, d)
     End Sub

@@ -130,6 +130,15 @@ Public Class BasePressureTests
             Mouse(box, "MouseDown", MouseButtons.Middle, 300, 200)
             Mouse(box, "MouseUp", MouseButtons.Middle, 350, 220)
             bp.Button2.PerformClick()
+            ' Two zoom boxes about the middle keep the section in the middle (to the few pixels the
+            ' handlers' whole-pixel focus loses).
+            For Each k In {1, 2}
+                Mouse(box, "MouseDown", MouseButtons.Left, box.Width \ 8, box.Height \ 8)
+                Mouse(box, "MouseUp", MouseButtons.Left, box.Width * 7 \ 8, box.Height * 7 \ 8)
+            Next
+            Dim zoomed As New Drawing.Bitmap(box.Image)
+            Dim drawn = Enumerable.Range(0, box.Width).Where(Function(x) zoomed.GetPixel(x, box.Height \ 2).ToArgb() <> Drawing.Color.White.ToArgb())
+            Assert.InRange((drawn.Min() + drawn.Max()) / 2, box.Width / 2 - 10, box.Width / 2 + 10)
             ' Each case: the neutral axis (red) only where the pressure is not uniform.
             bp.RadioButton2.Checked = True
             Dim red As New List(Of Integer)

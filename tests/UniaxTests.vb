@@ -96,6 +96,16 @@ Public Class UniaxTests
             views.Add(box.Image)
             uniax.Button2.PerformClick()
             views.Add(box.Image)
+            ' Two zoom boxes about the middle keep the section in the middle (to the few pixels the
+            ' handlers' whole-pixel focus loses).
+            uniax.RadioButton1.Checked = True
+            For Each k In {1, 2}
+                Raise(box, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, box.Width \ 8, box.Height \ 8, 0))
+                Raise(box, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, box.Width * 7 \ 8, box.Height * 7 \ 8, 0))
+            Next
+            Dim shot As New Bitmap(box.Image)
+            Dim drawn = Enumerable.Range(0, box.Width).Where(Function(x) shot.GetPixel(x, box.Height \ 2).ToArgb() <> Color.White.ToArgb())
+            Assert.InRange((drawn.Min() + drawn.Max()) / 2, box.Width / 2 - 10, box.Width / 2 + 10)
             uniax.RadioButton9.Checked = True
             For Each item In {0, 1, 2}
                 uniax.cmbSelectcase.SelectedIndex = item
