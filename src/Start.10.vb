@@ -88,6 +88,8 @@ Partial Public Class Start
             .Cells(r + 2, 1).Value = "Cross-Sectional Area (m²)"
         End With
 
+        'go to next upgrade
+        uniax_upgrade_to_1_9()
     End Sub
 
 End Class
