@@ -385,8 +385,12 @@ Namespace Microsoft.Office.Interop.Excel
             End Select
         End Function
         Private Shared Sub Write(cell As IXLCell, value As Object)
+            Dim number As Double
             If TypeOf value Is String AndAlso CStr(value).StartsWith("=") Then
                 cell.FormulaA1 = CStr(value).Substring(1)
+            ElseIf TypeOf value Is String AndAlso Double.TryParse(CStr(value), Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, number) Then
+                ' As in Excel, text that reads as a number is stored as that number.
+                cell.Value = number
             Else
                 cell.Value = XLCellValue.FromObject(value)
             End If
