@@ -1091,13 +1091,13 @@ Public Class Graphic
         ' graphicout refers to the same bitmap.
         backBmp = PictureBox1.Image
         graphicout = backBmp
-        picpath = StrAnalysis.path & IO.Path.DirectorySeparatorChar & "Snapshot-" & CStr(i) & ".bmp"
+        picpath = IO.Path.Combine(StrAnalysis.path, "Snapshot-" & CStr(i) & ".bmp")
 
         ' Dir returns "" when nothing matches. With Snapshot-1.bmp and Snapshot-2.bmp present,
         ' Snapshot-3.bmp is written.
         While Dir(picpath) <> ""
             i = i + 1
-            picpath = StrAnalysis.path & IO.Path.DirectorySeparatorChar & "Snapshot-" & CStr(i) & ".bmp"
+            picpath = IO.Path.Combine(StrAnalysis.path, "Snapshot-" & CStr(i) & ".bmp")
         End While
         backBmp.Save(picpath, Imaging.ImageFormat.Bmp)
         StrAnalysis.copytoexcel(picb, pich)
