@@ -19,23 +19,8 @@ Partial Public Class Base_Pressure
         Dim bm As New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.FillRectangle(New SolidBrush(backgroundcolor), 0, 0, PictureBox1.Width, PictureBox1.Height)
-        Hpic = PictureBox1.Height
-        Bpic = PictureBox1.Width
         Dim i As Integer
-        Dim xmin, xmax, ymin, ymax As Double
-        xmin = coord(1, 1) : xmax = coord(1, 1) : ymin = coord(1, 2) : ymax = coord(1, 2)
-        For i = 1 To coord(0, 0)
-            xmin = Math.Min(coord(i, 1), xmin)
-            xmax = Math.Max(coord(i, 1), xmax)
-            ymin = Math.Min(coord(i, 2), ymin)
-            ymax = Math.Max(coord(i, 2), ymax)
-        Next
-        ' Pixels per metre unzoomed.
-        Dim fit As Double = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
-        zoom_state()
-        Dim toscreen = Function(x As Double, y As Double) New PointF(
-            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * fit - crop_X) * magnifier,
-            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * fit - crop_Y) * magnifier)
+        Dim toscreen = section_to_screen()
 
         ' One polygon through every point: with a void, its bridge edge is drawn too, and the
         ' alternate fill leaves the void empty.
@@ -78,23 +63,9 @@ Partial Public Class Base_Pressure
         Dim bm As New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.FillRectangle(New SolidBrush(backgroundcolor), 0, 0, PictureBox1.Width, PictureBox1.Height)
-        Hpic = PictureBox1.Height
-        Bpic = PictureBox1.Width
         Dim c As Integer = casenotoshow
         Dim i As Integer
-        Dim xmin, xmax, ymin, ymax As Double
-        xmin = coord(1, 1) : xmax = coord(1, 1) : ymin = coord(1, 2) : ymax = coord(1, 2)
-        For i = 1 To coord(0, 0)
-            xmin = Math.Min(coord(i, 1), xmin)
-            xmax = Math.Max(coord(i, 1), xmax)
-            ymin = Math.Min(coord(i, 2), ymin)
-            ymax = Math.Max(coord(i, 2), ymax)
-        Next
-        Dim fit As Double = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
-        zoom_state()
-        Dim toscreen = Function(x As Double, y As Double) New PointF(
-            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * fit - crop_X) * magnifier,
-            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * fit - crop_Y) * magnifier)
+        Dim toscreen = section_to_screen()
 
         Dim pts(coord(0, 0) - 1) As PointF
         For i = 1 To coord(0, 0)
@@ -149,6 +120,28 @@ Partial Public Class Base_Pressure
     ''' After a mouse handler (scrolling) focus_point is the middle of the view in unzoomed pixels:
     ''' the crop is taken from it and it is handed back divided by the zoom, as the handlers read it.
     ''' </summary>
+    ''' <summary>
+    ''' Picture pixels of a point of coord (metres): unzoomed the section spans half the picture,
+    ''' about its middle; the zoom state then applies.
+    ''' </summary>
+    Function section_to_screen() As Func(Of Double, Double, PointF)
+        Hpic = PictureBox1.Height
+        Bpic = PictureBox1.Width
+        Dim xmin, xmax, ymin, ymax As Double
+        xmin = coord(1, 1) : xmax = coord(1, 1) : ymin = coord(1, 2) : ymax = coord(1, 2)
+        For i As Integer = 1 To coord(0, 0)
+            xmin = Math.Min(coord(i, 1), xmin)
+            xmax = Math.Max(coord(i, 1), xmax)
+            ymin = Math.Min(coord(i, 2), ymin)
+            ymax = Math.Max(coord(i, 2), ymax)
+        Next
+        ' Pixels per metre unzoomed.
+        Dim fit As Double = Math.Min(Bpic * 0.5 / (xmax - xmin), Hpic * 0.5 / (ymax - ymin))
+        zoom_state()
+        Return Function(x As Double, y As Double) New PointF(
+            (Bpic * 0.5 + (x - (xmin + xmax) / 2) * fit - crop_X) * magnifier,
+            (Hpic * 0.5 - (y - (ymin + ymax) / 2) * fit - crop_Y) * magnifier)
+    End Function
     Sub zoom_state()
         If overall_magnifier <= -1 Then overall_magnifier = old_modifier
         If scrolling = True Then
