@@ -327,6 +327,8 @@ Partial Public Class BIAX
     Sub biaxgraphical()
 
         initial_display = True
+        ' Unchecked first, so that CheckedChanged redraws even when the viewer is still open.
+        Me.RadioButton1.Checked = False
         Me.RadioButton1.Checked = True
 
     End Sub

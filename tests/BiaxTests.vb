@@ -108,6 +108,27 @@ Public Class BiaxTests
     End Sub
 
     <Fact>
+    Public Sub A_second_run_with_the_viewer_open_shows_the_new_section_and_options()
+        Run(Sub(s)
+            End Sub)
+        Dim b = Struct_Assist.My.MyProject.Forms.BIAX
+        b.Show()
+        b.biaxgraphical()
+        Assert.True(b.RadioButton2.Visible)
+        Dim first = Pixels(b)
+        Dim input = TheProgram.Start.oXl.Sheets("INPUT")
+        input.Range("SDPBi_stresscheck").Value = "No"
+        input.Range("SDPBi_Rectheight").Value = 900
+        Using New Dialogs()
+            b.designstart()
+        End Using
+        b.biaxgraphical()
+        Assert.False(b.RadioButton2.Visible)
+        Assert.NotEqual(first, Pixels(b))
+        b.Close()
+    End Sub
+
+    <Fact>
     Public Sub M_Mu_verdict_follows_the_ratio_divided_by_the_resistance_factor()
         ' Both cases lie at about 0.91 and 0.73 of the capacity; the given factors 0.8 and 0.9
         ' make the first 1.14 (NOT OK) and leave the second 0.81.
