@@ -119,8 +119,13 @@ Partial Public Class BIAX
             End If
         Next inct
 
-        cgyreinf = mom2X / areareinf
-        cgxreinf = mom2Y / areareinf
+        If areareinf = 0 Then
+            cgyreinf = 0
+            cgxreinf = 0
+        Else
+            cgyreinf = mom2X / areareinf
+            cgxreinf = mom2Y / areareinf
+        End If
 
         'Calculations to find the CG of concrete
         '-------------------------------------------------------------------
@@ -257,10 +262,15 @@ Partial Public Class BIAX
 
         Next inct
 
-        ' With no bars, or with m = 1, areareinf is 0, so both results are NaN and the NaN carries
-        ' into every gross inertia.
-        cgyreinf = mom2X / areareinf
-        cgxreinf = mom2Y / areareinf
+        ' With no bars, or with m = 1, areareinf is 0, so the bar centroid is taken at the origin
+        ' and the bars add nothing to the gross inertias.
+        If areareinf = 0 Then
+            cgyreinf = 0
+            cgxreinf = 0
+        Else
+            cgyreinf = mom2X / areareinf
+            cgxreinf = mom2Y / areareinf
+        End If
         cgxconc = CGXsum / Area
         cgyconc = CGYsum / Area
 
