@@ -104,10 +104,10 @@ Partial Public Class BIAX
             y1 = nextcoord(i1, 2)
             y2 = nextcoord(i1 + 1, 2)
 
-            ' Half-open comparisons make an edge crossing the centre line count once, and the
-            ' equality cases catch edges ending exactly on it. The sorted xs are then paired as
-            ' entry and exit points, which needs an even count.
-            If slicecentre <= y1 And slicecentre > y2 Then
+            ' Strict comparisons count an edge crossing the centre line between its ends, and the
+            ' equality cases count a vertex on it once for each edge rising away from it. The sorted
+            ' xs are then paired as entry and exit points, which needs an even count.
+            If slicecentre < y1 And slicecentre > y2 Then
                 x1 = nextcoord(i1, 1)
                 x2 = nextcoord(i1 + 1, 1)
 
@@ -115,7 +115,7 @@ Partial Public Class BIAX
                 totlen = totlen + 1
             End If
 
-            If slicecentre > y1 And slicecentre <= y2 Then
+            If slicecentre > y1 And slicecentre < y2 Then
                 x1 = nextcoord(i1, 1)
                 x2 = nextcoord(i1 + 1, 1)
 
