@@ -254,12 +254,13 @@ Partial Public Class BIAX
         'for upper bound     
         strain1_IRC_upper_bound = stressstrain(0, -1 * cracktotaldepth)
         ' Strains are read at the fibre y = -h and at y = 0. The strain at y = 0 is clamped to 0
-        ' or below, and the strain at -h is negated, so the coefficient is 0.5 +
-        ' strain2/(2*strain1). Example: strain1 = 0.001 and strain2 = -0.0004 give 0.3; strain2 =
-        ' 0 gives 0.5. The strain at -h must not be zero.
+        ' or below, and both strains are negated, so the coefficient is 0.5 +
+        ' strain2/(2*strain1). Example: negated strains 0.001 and 0.0004 give 0.7; strain2 = 0
+        ' gives 0.5. The strain at -h must not be zero.
         strain2_IRC_upper_bound = stressstrain(0, 0)
         If strain2_IRC_upper_bound > 0 Then strain2_IRC_upper_bound = 0
         strain1_IRC_upper_bound = strain1_IRC_upper_bound * -1
+        strain2_IRC_upper_bound = strain2_IRC_upper_bound * -1
 
         strain_average = (strain1_IRC_upper_bound + strain2_IRC_upper_bound) / 2
         strain_dist_coeffi = strain_average / strain1_IRC_upper_bound
