@@ -289,7 +289,7 @@ Partial Public Class BIAX
                 End If
             Next
 
-            y2(0) = n
+            y2(0) = m
 
             For n = 1 To y2(0) - 1
                 If temp_nextx(n) = 101 Then
