@@ -376,12 +376,15 @@ Partial Public Class BIAX
     End Sub
 
     Public Sub pmchartdisplay()
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim bm As New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim gr As Graphics
         gr = Graphics.FromImage(bm)
         Dim j, a As Integer
-        gr.FillRectangle(New SolidBrush(backgroundcolor), 0, 0, PictureBox1.Width, PictureBox1.Height)
+        Using bgBrush As New SolidBrush(backgroundcolor)
+            gr.FillRectangle(bgBrush, 0, 0, PictureBox1.Width, PictureBox1.Height)
+        End Using
         Dim pcross As Point
         Dim pcrossold As Point
         Dim xaxistopold As Point
@@ -582,6 +585,9 @@ Partial Public Class BIAX
         gr.DrawString("Moment Angle : " & NMtheta(casenotoshow) & "°", fontstringmain, Brushes.Black, pcross, drawFormat)
         ' Drawing goes to an off-screen bitmap set as the image, so the chart is kept when the box
         ' repaints.
+        gr.Dispose()
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = bm
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 End Class
