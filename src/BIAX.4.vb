@@ -11,6 +11,7 @@ Partial Public Class BIAX
         Dim numberrowc As Integer
         Dim valuec As Double
         Dim row As Integer
+        Dim maxrow As Integer
         Dim PC(1000) As Double
         Dim PT(1000) As Double
         Dim MLC(1000) As Double
@@ -27,6 +28,7 @@ Partial Public Class BIAX
             ' Case numbers index arrays sized 0..1000, so each must be between 1 and 1000.
             While valuec <> 0
                 row = CInt(valuec)
+                If row > maxrow Then maxrow = row
                 PC(row) = .Cells(xc + numberrowc, yc + 1).Value
                 MLC(row) = .Cells(xc + numberrowc, yc + 2).Value
                 MTC(row) = .Cells(xc + numberrowc, yc + 3).Value
@@ -44,9 +46,9 @@ Partial Public Class BIAX
             End While
 
         End With
-        ' This takes the case number of the last row read, not the largest one. The maxcasenos
+        ' This takes the largest case number read. The maxcasenos
         ' array must already have an element 1.
-        maxcasenos(1) = row
+        maxcasenos(1) = maxrow
         ReDim Pcase(maxcasenos(1), 2)
         ReDim MLcase(maxcasenos(1), 2)
         ReDim MTcase(maxcasenos(1), 2)
