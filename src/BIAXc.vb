@@ -17,6 +17,7 @@ Partial Public Class BIAX
         Dim y1, y2 As Single
         Dim clr As Color
         Dim sz As SizeF
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics
         Dim szdrawn As SizeF
         Dim bmp As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
@@ -175,7 +176,7 @@ Partial Public Class BIAX
         ' The step is a multiple of 100 strictly above xmin1/7. For 5000, 714 becomes 700 then
         ' 800, giving ticks 800 to 4800.
         scale = CInt((Math.Truncate(xmin1 / 7 / 100) * 100) + 100)
-        For i = 1 To 6
+        For i = 1 To Math.Min(6, (xmin1 - 1) \ scale)
             Dim sclprto As Integer
             sclprto = scale * i
             pnt11.X = (pnt1.X) + ((pnt6.X - pnt1.X) / (xmin1) * sclprto)
@@ -200,7 +201,7 @@ Partial Public Class BIAX
         ' The step is a multiple of 500 strictly above xmax1/12: 9000 gives 750, then 500, then
         ' 1000.
         scale = CInt((Math.Truncate(xmax1 / 12 / 500) * 500) + 500)
-        For i = 1 To 11
+        For i = 1 To Math.Min(11, (xmax1 - 1) \ scale)
             Dim sclprto As Integer
             sclprto = scale * i
             pnt11.X = pnt5.X
@@ -257,7 +258,10 @@ Partial Public Class BIAX
 
         ' The chart is built off screen and shown in one assignment, so a partly drawn chart is
         ' not displayed.
+        grp1.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bmp
+        If oldimage IsNot Nothing AndAlso oldimage IsNot bmp_temp Then oldimage.Dispose()
 
     End Sub
 
