@@ -869,8 +869,8 @@ Partial Public Class Base_Pressure
             Dim prev_theta_change, parti_thet_change As Double
             prev_theta_change = 0
             ' Target angle minus the angle the trial produced. laterthetaforUMC returns -180..180
-            ' and initialtheta returns -90..270.
-            parti_thet_change = thetainitial - laterthetaforUMC()
+            ' and initialtheta returns -90..270, so the difference is taken within -180..180.
+            parti_thet_change = Math.IEEERemainder(thetainitial - laterthetaforUMC(), 360)
             ' Each step is this difference divided by 2^Temp_pos; the search ends when the step
             ' falls below 0.05 degrees. Example: a difference of 8 with Temp_pos 3 gives a step of
             ' 1.
@@ -883,7 +883,7 @@ Partial Public Class Base_Pressure
                     prev_theta_change = parti_thet_change / System.Math.Pow(2, Temp_pos)
 
                     Stressthroughstrain()
-                    parti_thet_change = thetainitial - laterthetaforUMC()
+                    parti_thet_change = Math.IEEERemainder(thetainitial - laterthetaforUMC(), 360)
                 Else : Temp_pos = Temp_pos + 1
                 End If
                 ' After ten halvings the case is reported as not converged, and the last trial's
@@ -2100,7 +2100,7 @@ Partial Public Class Base_Pressure
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
 
 
-        Dim bmp As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+        Dim bmp As Object = Nothing
         Dim strPath As String
 
         Dim bounds As Rectangle
