@@ -7,6 +7,7 @@ Public Class Form1
     Dim pen1 As New System.Drawing.Pen(System.Drawing.Color.Black, 3) '创建画笔
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles dotbtn.Click
         '在画布上添加画点
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         ' A 3-pixel pen from (10,20) to (11,21) leaves a small blob that stands in for a point.
         Dim a1, a2 As Point : a1.X = 10 : a1.Y = 20 : a2.X = 11 : a2.Y = 21
@@ -15,6 +16,7 @@ Public Class Form1
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         '画线
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawLine(pen1, 20, 20, 160, 160)
     End Sub
@@ -22,12 +24,14 @@ Public Class Form1
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         '画椭圆
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawEllipse(pen1, 50, 50, 4, 4)   '矩形的内切椭圆，(50,50)是矩形左上角顶点，4,4是矩形长宽
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         '画弧线
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         ' GDI+ measures angles in degrees clockwise from the positive x-axis, so this arc runs
         ' from 150° to 310°.
@@ -36,12 +40,14 @@ Public Class Form1
 
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         '画扇形
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawPie(pen1, 50, 50, 150, 150, 0, 170)   '饼，矩形的内切椭圆的部分弧，(50,50)是矩形左上顶点，150，150是矩形长宽，0是起始角度,170是扫描角度
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
         '画矩形
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawRectangle(pen1, 30, 30, 50, 60)
     End Sub
@@ -52,6 +58,7 @@ Public Class Form1
         pt(0).X = 0 : pt(0).Y = 0 'x,y分别是三角形的一个顶点坐标
         pt(1).X = 40 : pt(1).Y = 120
         pt(2).X = 110 : pt(2).Y = 70
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawPolygon(pen1, pt)  '画多边形，关键是多边形的顶点集合，运行上面语句后，依次连接pt中的点
         '把后面的连接，仍然是第一个，达到了闭合，所以加了最后一段3-1
@@ -65,12 +72,14 @@ Public Class Form1
         pt(2).X = 110 : pt(2).Y = 70
         pt(3).X = 30 : pt(3).Y = 30
         pt(4).X = 170 : pt(4).Y = 10
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawPolygon(pen1, pt)
     End Sub
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
         '贝塞尔曲线
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
         g.DrawBezier(pen1, 10, 20, 140, 150, 100, 30, 150, 200)   '(10,20)表示起点，(140,150),(100,30)分别表示控制点，(150,200)表述结束点
     End Sub
@@ -78,6 +87,7 @@ Public Class Form1
     Sub try1()
         ' Refresh erases earlier drawings before the box is drawn.
         Me.PictureBox1.Refresh()
+        If g IsNot Nothing Then g.Dispose()
         g = Me.PictureBox1.CreateGraphics()
 
         Dim ii As Integer, jj As Integer
@@ -136,11 +146,11 @@ Public Class Form1
 
         ii = ii + 1
         jj = 1
-        a(ii, jj) = 2
+        a(ii, jj) = 1
         jj = jj + 1
-        a(ii, jj) = 2
+        a(ii, jj) = 1
         jj = jj + 1
-        a(ii, jj) = 2
+        a(ii, jj) = 1
 
         ii = ii + 1
         jj = 1
