@@ -96,6 +96,7 @@ Public Class Helper
                 If StrComp(pline_Layer, "VOID", vbTextCompare) = 0 Then
                     voidexists = True
                     index_arc_end_code = 0
+                    Dim void_first As Integer = void_r
                     ii_RowCount += 2
                     Dim gcode As Object = DXFRows(EntitiesStartAtRow + ii_RowCount).Trim()
                     Dim valcode As Object = DXFRows(EntitiesStartAtRow + ii_RowCount + 2).Trim()
@@ -123,7 +124,7 @@ Public Class Helper
                                 maxX = void_inicoord(void_r, 1)
                             End If
                             void_r += 1
-                        ElseIf gcode = 42 Then
+                        ElseIf gcode = 42 AndAlso index_arc_end_code = 1 AndAlso CDbl(DXFRows(EntitiesStartAtRow + ii_RowCount + 1).Trim()) <> 0 Then
                             arc_code = DXFRows(EntitiesStartAtRow + ii_RowCount + 1).Trim()
                             an_arc_id = ""
                             If arc_code < 0 Then
@@ -140,8 +141,8 @@ Public Class Helper
                                 iniX = DXFRows(EntitiesStartAtRow + ii_RowCount + 3).Trim() / 1000
                                 iniY = DXFRows(EntitiesStartAtRow + ii_RowCount + 5).Trim() / 1000
                             Else
-                                iniX = void_inicoord(1, 1)
-                                iniY = void_inicoord(1, 2)
+                                iniX = void_inicoord(void_first, 1)
+                                iniY = void_inicoord(void_first, 2)
                             End If
 
                             'by trigonometry
@@ -250,6 +251,7 @@ Public Class Helper
                 Else
 
                     index_arc_end_code = 0
+                    Dim shape_first As Integer = shape_r
                     ii_RowCount += 2
                     Dim gcode As Object = DXFRows(EntitiesStartAtRow + ii_RowCount).Trim()
                     Dim valcode As Object = DXFRows(EntitiesStartAtRow + ii_RowCount + 2).Trim()
@@ -268,7 +270,7 @@ Public Class Helper
                             End If
                             shape_r += 1
 
-                        ElseIf gcode = 42 Then
+                        ElseIf gcode = 42 AndAlso index_arc_end_code = 1 AndAlso CDbl(DXFRows(EntitiesStartAtRow + ii_RowCount + 1).Trim()) <> 0 Then
                             arc_code = DXFRows(EntitiesStartAtRow + ii_RowCount + 1).Trim()
                             an_arc_id = ""
                             If arc_code < 0 Then
@@ -285,8 +287,8 @@ Public Class Helper
                                 iniX = DXFRows(EntitiesStartAtRow + ii_RowCount + 3).Trim() / 1000
                                 iniY = DXFRows(EntitiesStartAtRow + ii_RowCount + 5).Trim() / 1000
                             Else
-                                iniX = inicoord(1, 1)
-                                iniY = inicoord(1, 2)
+                                iniX = inicoord(shape_first, 1)
+                                iniY = inicoord(shape_first, 2)
                             End If
 
                             'by trigonometry
