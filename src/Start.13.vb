@@ -454,7 +454,7 @@ Partial Public Class Start
                     .Cells(1 + loop_add, 1).Value = " " & track_read(i) & ", STRESS, " & tendon_jack_read(i) & ", " & begin_jack & ", " & end_jack & ", 1, " & tendon_group_read(i)
 
                     'CODE FOR MIRRORING MIROR
-                    If tendon_mirror = "Yes" And temp_load = 1 And tendon_load_read(i) = 2 Then
+                    If tendon_mirror = "Yes" And temp_load = 1 And tendon_load_read(i) = 2 And use_table <> "No" Then
                         loop_add = loop_add + 1
                         .Cells(1 + loop_add, 1).Value = " " & track_read(i) & tendon_mirror_prefix & ", STRESS, " & tendon_jack_read(i) & ", " & begin_jack & ", " & end_jack & ", 1, " & tendon_group_read(i)
                     End If
