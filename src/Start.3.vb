@@ -99,7 +99,7 @@ Partial Public Class Start
         If File.Exists(filename_notepad) Then
 
             Try
-                Dim sr As StreamReader = New StreamReader(filename_notepad)
+                Using sr As StreamReader = New StreamReader(filename_notepad)
                 'Read the first line of text
                 line = sr.ReadLine()
 
@@ -142,6 +142,7 @@ Partial Public Class Start
                     error_occured = True
                     Exit Try
                 End If
+                End Using
 
             Catch ex As Exception
                 txbStatus.AppendText(Environment.NewLine + "-->> Error Occured... Notepad File could not be read.")
@@ -322,8 +323,9 @@ Partial Public Class Start
     End Function
 
     ''' <summary>
-    ''' Returns True only when the run must abort because the file is read-only. False also covers
-    ''' the case where an open copy was found and the analysis has already started.
+    ''' Returns True only when the run must abort because the file is read-only or cannot be
+    ''' checked. False also covers the case where an open copy was found and the analysis has
+    ''' already started.
     ''' </summary>
     Public Function check_if_file_readonly()
 
@@ -377,7 +379,9 @@ Partial Public Class Start
                 Catch ex As Exception
                     MsgBox("Error: " & ex.Message)
                     If wb IsNot Nothing Then Marshal.ReleaseComObject(wb)
+                    wb = Nothing
                     If oXl IsNot Nothing AndAlso Me.oXl Is Nothing Then Marshal.ReleaseComObject(oXl)
+                    oXl = Nothing
                 Finally
                     ' Freigabe der COM-Objekte
                     If wb IsNot Nothing Then Marshal.ReleaseComObject(wb)
@@ -387,6 +391,7 @@ Partial Public Class Start
             End If
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical, "File Error")
+            Return True
         End Try
         Return False
     End Function
