@@ -224,11 +224,11 @@ Partial Public Class Start
 
             ' The 12 rows inserted above moved SDPBi_UMCCheckstart down, so its row is read again.
             ' For example, if the start was at row 100, rows go in at 93 and the start moves to
-            ' 112. That gives x = 92, so the block is pasted at 94 and SDPBi_IRCCrackstart lands
-            ' on 96.
+            ' 112. That gives x = 93, so the block is pasted at 95 and SDPBi_IRCCrackstart lands
+            ' on 97.
             r = .Range("SDPBi_UMCCheckstart").row
 
-            x = r - 20
+            x = r - 19
             d = 0
 
             .Cells(x + d, 2).Value = "Crack Width Check (as per IRC-112)"
@@ -302,6 +302,8 @@ Partial Public Class Start
                 End If
             Next
             If row = "" Then
+                wb.Close(False)
+                wb = Nothing
                 MsgBox("Default files of the program has been corrupted. Please reinstall the program.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Settings.App_Name)
                 upgrade = False
                 Exit Sub
