@@ -36,7 +36,7 @@ Partial Public Class Start
             .Rows(pass_radiobutton_row - 1).Select
             ' Inserting above SDPBi_ODRatio pushes that named cell down one row, leaving a blank
             ' row directly above it for the selector.
-            oXl.Sheets(activesheet).Rows(pass_radiobutton_row - 1).insert(shift:=Excel.XlInsertShiftDirection.xlShiftDown)
+            oXl.Sheets(activesheet).Rows(pass_radiobutton_row).insert(shift:=Excel.XlInsertShiftDirection.xlShiftDown)
 
             ' The row is read again because the insert moved the named cell. For example, if it
             ' was at row 20, it is now at row 21 and the new blank row is 20.
