@@ -39,10 +39,10 @@ Partial Public Class StrAnalysis
         Dim dp5a As Double = h5 - p5
         Dim dp6a As Double = h6 - p6
         Dim FEFTrimomval1 As Integer
-        If dp1a <> 0 Or dp2a <> 0 Or dp3a <> 0 Or dp4a <> 0 Or dp5a <> 0 Then
+        If dp1a <> 0 Or dp2a <> 0 Or dp3a <> 0 Or dp4a <> 0 Or dp5a <> 0 Or dp6a <> 0 Then
             FEFTrimomval1 = FEFTrimom(loadcase, dp1a, dp2a, dp3a, dp4a, dp5a, dp6a, element2, direction, L1, L2)
         End If
-        If p1 <> 0 Or p2 <> 0 Or p3 <> 0 Or p4 <> 0 Or p5 <> 0 Then
+        If p1 <> 0 Or p2 <> 0 Or p3 <> 0 Or p4 <> 0 Or p5 <> 0 Or p6 <> 0 Then
             FEFTrimomval1 = FEFUniMom(loadcase, p1, p2, p3, p4, p5, p6, element2, direction, L1, L2)
         End If
         gout = FEFTrimomval1
