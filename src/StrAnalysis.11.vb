@@ -145,7 +145,7 @@ Partial Public Class StrAnalysis
                                 ElseIf (lxa < m * l(lph) And lxa >= (m - 1) * l(lph)) And lxb < m * l(lph) Then
                                     ax = lxa - (m - 1) * l(lph)
                                     b = lxb - (m - 1) * l(lph)
-                                ElseIf (lxa < m * l(lph) And lxa >= (m - 1) * l(lph)) And lxb > m * l(lph) Then
+                                ElseIf (lxa < m * l(lph) And lxa >= (m - 1) * l(lph)) And lxb >= m * l(lph) Then
                                     ax = lxa - (m - 1) * l(lph)
                                     b = l(lph)
                                 ElseIf (lxa < (m - 1) * l(lph)) And lxb >= m * l(lph) Then
@@ -187,7 +187,7 @@ Partial Public Class StrAnalysis
                                         wx1_(k) = wx(k)
                                         wx2_(k) = wx1(k)
                                     Next k
-                                ElseIf (lxa < m * l(lph) And lxa >= (m - 1) * l(lph)) And lxb > m * l(lph) Then
+                                ElseIf (lxa < m * l(lph) And lxa >= (m - 1) * l(lph)) And lxb >= m * l(lph) Then
                                     ax = lxa - (m - 1) * l(lph)
                                     b = l(lph)
                                     For k = 1 To 6
