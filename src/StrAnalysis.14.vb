@@ -313,7 +313,7 @@ Partial Public Class StrAnalysis
                             Start.txbStatus.AppendText(Environment.NewLine & "Nodes in Group No. " & supcom & " does not Exist which is used in row no " & y + k & ".....Re-Check.....")
                             Exit Sub
                         End If
-                        If (smin < 1000) Then
+                        If (smin < 1001) Then
                             For p = smul To smin
                                 For q = 1 To groupnode(supcom, 0)
                                     j = groupnode(supcom, q)
