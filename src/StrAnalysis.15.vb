@@ -61,6 +61,7 @@ Partial Public Class StrAnalysis
                 x2 = xnode2 - xnode1
                 y2 = ynode2 - ynode1
                 z2 = znode2 - znode1
+                If y1 = y2 Then y1 = y1 + 100
 
                 xnode1 = 0
                 ynode1 = 0
@@ -151,6 +152,7 @@ Partial Public Class StrAnalysis
                 x2 = xnode2 - xnode1
                 y2 = ynode2 - ynode1
                 z2 = znode2 - znode1
+                If y1 = y2 Then y1 = y1 + 100
 
                 xnode1 = 0
                 ynode1 = 0
