@@ -22,6 +22,7 @@ Partial Public Class StrAnalysis
         Dim combnofactor(1000, 100) As Single
         Dim combmethod(1000) As String
         Dim loadcaseno, combcolno, loadfns As Integer
+        Dim entryno As Integer
         Dim i, maxcomp As Integer
 
         rowc = oXl.Sheets(sheet1).Range("SDPCombination").Row 'Starting row for loadcasesinfo
@@ -37,6 +38,7 @@ Partial Public Class StrAnalysis
         ' not read.
         Do Until combindexno(comb_from) = 0 Or combname(comb_from) = ""
             loadfns = 1
+            entryno = 1
             combmethod(comb_from) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2).Value
             loadcaseno = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 3 + 2 * (loadfns - 1)).Value
             ' References to combinations are resolved through this map from index number to row
@@ -46,17 +48,17 @@ Partial Public Class StrAnalysis
             ' A blank or zero number cell ends this row's entries.
             Do Until loadcaseno = 0
 
-                combfactor(comb_from, loadfns) = loadcaseno
+                combfactor(comb_from, entryno) = loadcaseno
                 ' Entries run in pairs after the method column: number, then factor. Example:
                 ' entry 2 reads its number from colc + 5 and its factor from colc + 6.
-                combnofactor(comb_from, loadfns) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2 * (loadfns - 1) + 4).Value
+                combnofactor(comb_from, entryno) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2 * (loadfns - 1) + 4).Value
                 ' A number up to maximumloadcasenos is used directly as the last index of
                 ' finalforce, displacements, reaction and finalforcelink. Numbers above it and
                 ' below 1000 have no results, so they are reported and dropped.
                 If loadcaseno > maximumloadcasenos And loadcaseno < 1000 Then
                     MsgBox(" Load Case No " & loadcaseno & " used in Combination No " & combindexno(comb_from) & " does not exist.")
-                    combfactor(comb_from, loadfns) = 0
-                    combnofactor(comb_from, loadfns) = 0.0
+                    combfactor(comb_from, entryno) = 0
+                    combnofactor(comb_from, entryno) = 0.0
                 End If
 
                 ' Numbers above 1000 name other combinations by index number. Only an index larger
@@ -65,9 +67,10 @@ Partial Public Class StrAnalysis
                 ' row further down would still hold zeros when read.
                 If loadcaseno > 1000 And loadcaseno > combindexno(comb_from - 1) Then
                     MsgBox(" Combination No " & loadcaseno & " used in Combination No " & combindexno(comb_from) & " does not exist.")
-                    combfactor(comb_from, loadfns) = 0
-                    combnofactor(comb_from, loadfns) = 0.0
+                    combfactor(comb_from, entryno) = 0
+                    combnofactor(comb_from, entryno) = 0.0
                 End If
+                If combfactor(comb_from, entryno) <> 0 Then entryno = entryno + 1
                 loadfns = loadfns + 1
 
                 loadcaseno = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 3 + 2 * (loadfns - 1)).Value
