@@ -96,9 +96,9 @@ Partial Public Class StrAnalysis
             Case "Local"
                 j = 1
                 k = 4
-                ' m2 = 0 marks a full-span load. Torsion then splits evenly, −q·l/2 at each end,
-                ' instead of using the m2/m3 shares.
-                If m2 = 0 Then
+                ' m2 = 0 together with m3 = 0 marks a full-span load. Torsion then splits evenly,
+                ' −q·l/2 at each end, instead of using the m2/m3 shares.
+                If m2 = 0 And m3 = 0 Then
                     Fc = (m * (qfq(j) * l(i))) / 2
                     Ffc = (m * (qfq(j) * l(i))) / 2
                 Else
@@ -123,7 +123,7 @@ Partial Public Class StrAnalysis
             Case "Global"
                 j = 1
                 k = 4
-                If m2 = 0 Then
+                If m2 = 0 And m3 = 0 Then
                     Fc = (m * (qfq(j) * l(i))) / 2
                     Ffc = (m * (qfq(j) * l(i))) / 2
                 Else
@@ -134,7 +134,7 @@ Partial Public Class StrAnalysis
                 FeF(k + 6) = FeF(k + 6) + Ffc
                 j = 2
                 k = 5
-                If m2 = 0 Then
+                If m2 = 0 And m3 = 0 Then
                     Fc = (m * (qfq(j) * l(i))) / 2
                     Ffc = (m * (qfq(j) * l(i))) / 2
                 Else
@@ -145,7 +145,7 @@ Partial Public Class StrAnalysis
                 FeF(k + 6) = FeF(k + 6) + Ffc
                 j = 3
                 k = 6
-                If m2 = 0 Then
+                If m2 = 0 And m3 = 0 Then
                     Fc = (m * (qfq(j) * l(i))) / 2
                     Ffc = (m * (qfq(j) * l(i))) / 2
                 Else
@@ -182,7 +182,7 @@ Partial Public Class StrAnalysis
             Next
         End If
         'START RELEASES
-        If m2 = 0 Then
+        If m2 = 0 And m3 = 0 Then
             FeF1(5) = 0
             FeF1(6) = 0
             FeF1(11) = 0
@@ -193,8 +193,16 @@ Partial Public Class StrAnalysis
         v1 = (L2 ^ 2 / 2 - L1 ^ 2 / 2) / l(i)
         ' In local terms, start torsion becomes −q·Vf and end torsion −q·v1, where Vf + v1 = L2 −
         ' L1. For example, l = 4, L1 = 0, L2 = 2 gives Vf = 1.5 and v1 = 0.5.
-        If m2 <> 0 Then FeF1(4) = -FeF1(4) / m2 * Vf
-        If m3 <> 0 Then FeF1(10) = -FeF1(10) / m3 * v1
+        If m2 <> 0 Then
+            FeF1(4) = -FeF1(4) / m2 * Vf
+        ElseIf m3 <> 0 Then
+            FeF1(4) = -FeF1(10) / m3 * Vf
+        End If
+        If m3 <> 0 Then
+            FeF1(10) = -FeF1(10) / m3 * v1
+        ElseIf m2 <> 0 Then
+            FeF1(10) = FeF1(4) / Vf * v1
+        End If
         ' A pinned-pinned member keeps only end forces, so all six moment slots are cleared.
         If membertype(i) = "Pinned-Pinned" Then
             For j = 1 To 12
@@ -407,11 +415,15 @@ Partial Public Class StrAnalysis
         ' skipped.
         If Pointdist = l(i) Then
             FeF1(4) = 0
+        ElseIf n1 = 0 Then
+            FeF1(4) = -FeF1(10) / n2 * (l(i) - Pointdist) / l(i)
         Else
             FeF1(4) = -FeF1(4) / n1 * (l(i) - Pointdist) / l(i)
         End If
         If Pointdist = 0 Then
             FeF1(10) = 0
+        ElseIf n2 = 0 Then
+            FeF1(10) = FeF1(4) / (l(i) - Pointdist) * Pointdist
         Else
             FeF1(10) = -FeF1(10) / n2 * (Pointdist / l(i))
         End If
@@ -428,6 +440,8 @@ Partial Public Class StrAnalysis
         ' 0.3516M and 0.40625M. This needs 0 < Pointdist < l, otherwise the divisions give NaN or
         ' infinity.
         If membertype(i) = "Pinned-Fixed" Then
+            ' At a = 2l/3, n2 is 0: the end moments are taken from the start ones (M·n1).
+            If n2 = 0 Then FeF1(11) = FeF1(5) / n1 * (1 - 3 * (cf1 / l(i)) ^ 2) / 2 : FeF1(12) = FeF1(6) / n1 * (1 - 3 * (cf1 / l(i)) ^ 2) / 2
             For j = 1 To 12
                 If j = 2 Or j = 3 Or j = 8 Or j = 9 Then
                     FeF1(j) = FeF1(j) * ((l(i) ^ 3 / 6) / Pointdist / (l(i) - Pointdist)) * (1.5 / l(i)) * (1 - (cf1 / l(i)) ^ 2)
@@ -435,7 +449,7 @@ Partial Public Class StrAnalysis
                 If j = 4 Or j = 5 Or j = 6 Then
                     FeF1(j) = 0
                 End If
-                If j = 11 Or j = 12 Then
+                If (j = 11 Or j = 12) And n2 <> 0 Then
                     FeF1(j) = FeF1(j) * (l(i) / cf1 / (2 - 3 * cf1 / l(i))) * (1 - 3 * (cf1 / l(i)) ^ 2) / 2
 
                 End If
@@ -456,7 +470,12 @@ Partial Public Class StrAnalysis
                     FeF1(j) = FeF1(j) * ((l(i) ^ 3 / 6) / Pointdist / (l(i) - Pointdist)) * (1.5 / l(i)) * (1 - (cf1 / l(i)) ^ 2)
                 End If
                 If j = 5 Or j = 6 Then
-                    FeF1(j) = FeF1(j) * (l(i) / cf1 / (2 - 3 * cf1 / l(i))) * (1 - 3 * (cf1 / l(i)) ^ 2) / 2
+                    ' At a = l/3, n1 is 0: the start moments are taken from the end ones (M·n2).
+                    If n1 = 0 Then
+                        FeF1(j) = FeF1(j + 6) / n2 * (1 - 3 * (cf1 / l(i)) ^ 2) / 2
+                    Else
+                        FeF1(j) = FeF1(j) * (l(i) / cf1 / (2 - 3 * cf1 / l(i))) * (1 - 3 * (cf1 / l(i)) ^ 2) / 2
+                    End If
                 End If
                 If j = 4 Then
                     FeF1(j) = FeF1(j) / cf1 * l(i)
