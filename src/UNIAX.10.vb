@@ -4,6 +4,7 @@ Partial Public Class UNIAX
     Inherits System.Windows.Forms.Form
 
     Public Sub stress_strain_curve_concrete_display()
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim bitmap As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim graph As Graphics = Graphics.FromImage(bitmap)
@@ -104,7 +105,7 @@ Partial Public Class UNIAX
         graph.DrawString(MAXX, fontstring, Brushes.Black, point1, drawFormat)
 
         Dim NUMBOFPOINTSX As Integer
-        ' Six ticks are spaced at MAXX/7 truncated plus one. For example, MAXX 40 gives 6, so
+        ' Up to six ticks are spaced at MAXX/7 truncated plus one. For example, MAXX 40 gives 6, so
         ' ticks fall at 6, 12 and so on up to 36, all left of the MAXX label.
         NUMBOFPOINTSX = Math.Truncate(MAXX / 7 / 1) * 1 + 1
 
@@ -112,6 +113,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 6 Step 1
             FORPOINTx = NUMBOFPOINTSX * i
+            If FORPOINTx >= MAXX Then Exit For
             point2.X = PX.X + (PY1.X - PX.X) / MAXX * FORPOINTx
             point2.Y = PX1.Y
             point1.X = point2.X
@@ -129,7 +131,7 @@ Partial Public Class UNIAX
         drawFormat.LineAlignment = StringAlignment.Center
 
         Dim NUMBOFPOINTSY As Integer
-        ' Eleven ticks are spaced at MAXY/12 truncated plus one. For example, MAXY 240 gives 21,
+        ' Up to eleven ticks are spaced at MAXY/12 truncated plus one. For example, MAXY 240 gives 21,
         ' so ticks fall at 21 to 231.
         NUMBOFPOINTSY = Math.Truncate(MAXY / 12 / 1) * 1 + 1
 
@@ -137,6 +139,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 11 Step 1
             FORPOINTy = NUMBOFPOINTSY * i
+            If FORPOINTy >= MAXY Then Exit For
             point2.X = PX1.X
             point2.Y = PX1.Y + (PX.Y - PX1.Y) / MAXY * FORPOINTy
             point1.X = point2.X - 10
@@ -204,12 +207,17 @@ Partial Public Class UNIAX
 
         ' The chart is drawn on an off-screen bitmap and kept as the box image. This way it
         ' survives repaints, and Button10_Click can save it.
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmap
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+        backbrush.Dispose()
+        graph.Dispose()
 
     End Sub
 
 
     Public Sub stress_strain_curve_prestress_display()
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim bitmap As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim graph As Graphics = Graphics.FromImage(bitmap)
@@ -296,6 +304,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 6 Step 1
             FORPOINTx = NUMBOFPOINTSX * i
+            If FORPOINTx >= MAXX Then Exit For
             point2.X = PX.X + (PY1.X - PX.X) / MAXX * FORPOINTx
             point2.Y = PX1.Y
             point1.X = point2.X
@@ -317,6 +326,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 11 Step 1
             FORPOINTy = NUMBOFPOINTSY * i
+            If FORPOINTy >= MAXY Then Exit For
             point2.X = PX1.X
             point2.Y = PX1.Y + (PX.Y - PX1.Y) / MAXY * FORPOINTy
             point1.X = point2.X - 10
@@ -375,11 +385,16 @@ Partial Public Class UNIAX
         PX.Y = PX.Y
         graph.DrawString("Prestress Steel Stress Strain Curve", fontstringmain, Brushes.Black, PX, drawFormat)
 
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmap
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+        backbrush.Dispose()
+        graph.Dispose()
 
     End Sub
 
     Public Sub stress_strain_curve_steel_display()
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim bitmap As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim graph As Graphics = Graphics.FromImage(bitmap)
@@ -482,6 +497,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 6 Step 1
             FORPOINTx = NUMBOFPOINTSX * i
+            If FORPOINTx >= MAXX Then Exit For
             point2.X = PX.X + (PY1.X - PX.X) / MAXX * FORPOINTx
             point2.Y = PX1.Y
             point1.X = point2.X
@@ -503,6 +519,7 @@ Partial Public Class UNIAX
 
         For i = 1 To 11 Step 1
             FORPOINTy = NUMBOFPOINTSY * i
+            If FORPOINTy >= MAXY Then Exit For
             point2.X = PX1.X
             point2.Y = PX1.Y + (PX.Y - PX1.Y) / MAXY * FORPOINTy
             point1.X = point2.X - 10
@@ -560,7 +577,11 @@ Partial Public Class UNIAX
         PX.Y = PX.Y
         graph.DrawString("Reinf. Steel Stress Strain Curve", fontstringmain, Brushes.Black, PX, drawFormat)
 
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmap
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+        backbrush.Dispose()
+        graph.Dispose()
 
     End Sub
 
@@ -568,6 +589,7 @@ Partial Public Class UNIAX
     Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
 
         Dim bitmap As New Bitmap(PictureBox1.Width, PictureBox1.Height)
+        If g IsNot Nothing Then g.Dispose()
         g = Graphics.FromImage(bitmap)
         Dim filename As String
         Dim y As Integer
@@ -578,6 +600,8 @@ Partial Public Class UNIAX
         rectangle.Width = PictureBox1.Width
         ' This needs one of the display methods to have run first, since the saved image is the
         ' one they last assigned to the box.
+        g.Dispose()
+        bitmap.Dispose()
         bitmap = PictureBox1.Image
         Dim book_name As String
         Dim sheet_calculations As String
