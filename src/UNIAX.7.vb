@@ -44,10 +44,11 @@ Partial Public Class UNIAX
             DXF_UMC(i + 1) = folderpath & oXl.Sheets(sheet1).Cells(j + 2, k + i + 1).Value
             If sectiontype = "Varying Custom" Then
                 Dim cnumber As String = oXl.Sheets(sheet1).Cells(j + 3, k + i + 1).Value
-                If IsNumeric(cnumber) Then
-                    ' Val returns a Double, so a value such as 2.5 passes IsNumeric and is rounded
-                    ' on assignment, with halves going to even.
-                    Vary_Custom_UMC(i + 1) = Val(cnumber)
+                Dim cvalue As Integer
+                If Integer.TryParse(cnumber, cvalue) Then
+                    ' Only whole section numbers are accepted, so a value such as 2.5 or 1,200
+                    ' shows the message below.
+                    Vary_Custom_UMC(i + 1) = cvalue
                 Else
                     MsgBox("Please enter only integer value i.e. Section No in Varying Custom Section Option.", MsgBoxStyle.Critical, My.Settings.App_Name)
                     EndAnalysis = "Exit"
