@@ -332,10 +332,12 @@ Partial Public Class UNIAX
             End If
         Next
 
-        ' With no bars, or all weights zero, B_o_A is 0 and y_xE and x_yE become NaN. The NaN then
-        ' carries into the totals through 0 times NaN.
-        y_xE = Ax_yE / B_o_A
-        x_yE = Ay_xE / B_o_A
+        ' With no bars, or all weights zero, B_o_A is 0 and y_xE and x_yE stay 0, so the bar terms
+        ' add nothing to the totals.
+        If B_o_A <> 0 Then
+            y_xE = Ax_yE / B_o_A
+            x_yE = Ay_xE / B_o_A
+        End If
         Concx = Fy_o_A / S_o_A
         Concy = Fx_o_A / S_o_A
 
@@ -487,8 +489,10 @@ Partial Public Class UNIAX
             Inaxy = Inaxy + (m - 1) * qsa * x1 * y1
         Next
 
-        y_xE = Ax_yE / B_o_A
-        x_yE = Ay_xE / B_o_A
+        If B_o_A <> 0 Then
+            y_xE = Ax_yE / B_o_A
+            x_yE = Ay_xE / B_o_A
+        End If
         Concx = Fy_o_A / S_o_A
         Concy = Fx_o_A / S_o_A
 
