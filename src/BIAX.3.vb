@@ -257,9 +257,12 @@ Partial Public Class BIAX
             .Range("SDPBI_Iyy_withReinf").value = MOI_Iyy_Gross_For_Output
 
             ' Steel second moment is the gross-minus-concrete difference divided by (m - 1), and r
-            ' = √(I / As). A zero bar area or m = 1 makes this divide by zero.
-            Dim rxx As Double = Math.Sqrt((MOI_Ixx_Gross_For_Output - MOI_Ixx_Conc_For_Output) / (m - 1) * 1000000 / reinfareafordisp)
-            Dim ryy As Double = Math.Sqrt((MOI_Iyy_Gross_For_Output - MOI_Iyy_Conc_For_Output) / (m - 1) * 1000000 / reinfareafordisp)
+            ' = √(I / As). With no bars, or m = 1, there is no steel inertia and the radii stay 0.
+            Dim rxx, ryy As Double
+            If reinfareafordisp <> 0 And m <> 1 Then
+                rxx = Math.Sqrt((MOI_Ixx_Gross_For_Output - MOI_Ixx_Conc_For_Output) / (m - 1) * 1000000 / reinfareafordisp)
+                ryy = Math.Sqrt((MOI_Iyy_Gross_For_Output - MOI_Iyy_Conc_For_Output) / (m - 1) * 1000000 / reinfareafordisp)
+            End If
 
             rxx = (rxx / 1000)
             ryy = (ryy / 1000)
