@@ -101,8 +101,8 @@ Partial Public Class BIAX
         drawFormat.Alignment = StringAlignment.Center
         drawFormat.LineAlignment = StringAlignment.Near
         g2.DrawString("0", fontstring, Brushes.Black, CType(zero_point_X_Y, PointF))
-        ' Tick spacing is floor(iplotmin / 7) + 1, with six ticks drawn. For iplotmin 4 the step
-        ' is 1, so the ticks run to 6, past the axis end.
+        ' Tick spacing is floor(iplotmin / 7) + 1, with up to six ticks drawn below the axis end.
+        ' For iplotmin 4 the step is 1, so the ticks run to 3.
         x = Truncate(iplotmin / 7 / 1) * 1 + 1
         Dim coord_div_point As New Point
         Dim coord_txt_point As New Point
@@ -117,6 +117,7 @@ Partial Public Class BIAX
         ' Automated loop to display the x values and the division lines
         For ii = 1 To 6
             xlab = x * ii
+            If xlab >= iplotmin Then Exit For
             coord_div_point.X = bounding_box_point1.X + ((bounding_box_point4.X - bounding_box_point1.X) / iplotmin * xlab)
             coord_div_point.Y = zero_point_X_Y.Y
             coord_txt_point.X = coord_div_point.X
@@ -126,19 +127,20 @@ Partial Public Class BIAX
             g2.DrawString(xlab, fontstring, Brushes.Black, CType(coord_txt_point, PointF), drawFormat)
         Next ii
 
-        ' The axis line is redrawn from the sixth tick back to the origin.
+        ' The axis line is redrawn from the last tick back to the origin.
         g2.DrawLine(pen1, coord_div_point, zero_point_X_Y)
 
         ' / ________________ y axis________________\
 
         drawFormat.Alignment = StringAlignment.Far
         drawFormat.LineAlignment = StringAlignment.Center
-        ' The step is floor(iplotmax / 12) + 1 with eleven ticks. For iplotmax 36 the step is 4
-        ' and the labels reach 44.
+        ' The step is floor(iplotmax / 12) + 1 with up to eleven ticks below the axis top. For
+        ' iplotmax 36 the step is 4 and the labels reach 32.
         y = Truncate(iplotmax / 12 / 1) * 1 + 1
 
         For ii = 1 To 11
             ylab = y * ii
+            If ylab >= iplotmax Then Exit For
             coord_div_point.X = zero_point_X_Y.X
             coord_div_point.Y = zero_point_X_Y.Y + ((bounding_box_point1.Y - zero_point_X_Y.Y) / iplotmax * ylab)
             coord_txt_point.X = coord_div_point.X - 10
@@ -320,6 +322,7 @@ Partial Public Class BIAX
         ' Automated loop to display the x values and the division lines
         For ii = 1 To 6
             xlab = x * ii
+            If xlab >= iplotmin Then Exit For
             coord_div_point.X = bounding_box_point1.X + ((bounding_box_point4.X - bounding_box_point1.X) / iplotmin * xlab)
             coord_div_point.Y = zero_point_X_Y.Y
             coord_txt_point.X = coord_div_point.X
@@ -339,6 +342,7 @@ Partial Public Class BIAX
 
         For ii = 1 To 11
             ylab = y * ii
+            If ylab >= iplotmax Then Exit For
             coord_div_point.X = zero_point_X_Y.X
             coord_div_point.Y = zero_point_X_Y.Y + ((bounding_box_point1.Y - zero_point_X_Y.Y) / iplotmax * ylab)
             coord_txt_point.X = coord_div_point.X - 10
