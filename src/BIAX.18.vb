@@ -499,9 +499,9 @@ Partial Public Class BIAX
         drawFormat.LineAlignment = StringAlignment.Near
         Dim depth As Integer
         ' The tick step is a seventh of MVRatioY rounded up to a hundred; with 3000 that is 500,
-        ' giving ticks from 500 to 3000.
+        ' giving ticks from 500 to 2500 below the axis end.
         depth = Truncate(MVRatioY / 7 / 100) * 100 + 100
-        For j = 1 To 6 Step 1
+        For j = 1 To Math.Min(6, (MVRatioY - 1) \ depth) Step 1
             ' From here a no longer holds the case index, which is why later lines use
             ' casenotoshow.
             a = depth * j
@@ -526,7 +526,7 @@ Partial Public Class BIAX
         drawFormat.LineAlignment = StringAlignment.Center
         ' The step is a twelfth of MVRatioX rounded up to 500; with 6000 that is 1000.
         depth = Truncate(MVRatioX / 12 / 500) * 500 + 500
-        For j = 1 To 11 Step 1
+        For j = 1 To Math.Min(11, (MVRatioX - 1) \ depth) Step 1
             a = depth * j
             crosscoor.X = xaxistopold.X
             ' (pcross.Y - xaxistopold.Y) / MVRatioX gives the same pixels per unit as the full
