@@ -8,7 +8,7 @@ Partial Public Class BIAX
     Inherits System.Windows.Forms.Form
     'following variables were added for IRC_crackwidthcheckstart
     Sub crackwidthcheckstart()
-        Dim rowno, columnno, Runningcolumn, SNo_cracklocal As Integer
+        Dim rowno, columnno, Runningcolumn, SNo_cracklocal, maxsno As Integer
         Dim Prelocal, MLlocal, MTlocal, MgDllocal, MqLLlocal As Double
         'Step 1 :"Read the input and place it in the global variables"
         Dim Pcrack1(1000), Pcrack2(1000), MLcrack1(1000), MLcrack2(1000), MTcrack1(1000), MTcrack2(1000) As Double
@@ -23,6 +23,7 @@ Partial Public Class BIAX
         ' as the array index, so serials must lie between 1 and 1000.
         While (Prelocal <> 0)
             SNo_cracklocal = Prelocal
+            If SNo_cracklocal > maxsno Then maxsno = SNo_cracklocal
             Pcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 1).Value
             MLcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 2).Value
             MTcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 3).Value
@@ -37,10 +38,9 @@ Partial Public Class BIAX
             Runningcolumn = Runningcolumn + 1
             Prelocal = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno).Value
         End While
-        ' The case count is the last serial read, so rows must be numbered 1..N in order. A
-        ' skipped serial is still analysed, with zero loads. An empty block leaves the count at 0
-        ' and runs no cases.
-        maxcasenos(2) = SNo_cracklocal
+        ' The case count is the largest serial read. A skipped serial is still analysed, with
+        ' zero loads. An empty block leaves the count at 0 and runs no cases.
+        maxcasenos(2) = maxsno
         ReDim Pcrack(maxcasenos(2), 2)
         ReDim MLcrack(maxcasenos(2), 2)
         ReDim MTcrack(maxcasenos(2), 2)
@@ -83,7 +83,7 @@ Partial Public Class BIAX
     End Sub
     Sub IRC_crackwidthcheckstart()
         'Conerts the values of sdpbi sheet to sdpbi sheet_IRC showing second limit state values of steel stress permissible value
-        Dim rowno, columnno, Runningcolumn, SNo_cracklocal As Integer
+        Dim rowno, columnno, Runningcolumn, SNo_cracklocal, maxsno As Integer
         Dim Prelocal, MLlocal, MTlocal, MgDllocal, MqLLlocal As Double
         'Step 1 :"Read the input and place it in the global variables"
         Dim Pcrack1(1000), MLcrack1(1000), MTcrack1(1000) As Double      'Pcrack1 = DL+LL, MLcrack1=DL+LL, MTcrack1 = DL+LL
@@ -95,6 +95,7 @@ Partial Public Class BIAX
         Prelocal = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno).Value
         While (Prelocal <> 0)
             SNo_cracklocal = Prelocal
+            If SNo_cracklocal > maxsno Then maxsno = SNo_cracklocal
             Pcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 1).Value
             MLcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 2).Value
             MTcrack1(SNo_cracklocal) = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno + 3).Value
@@ -103,7 +104,7 @@ Partial Public Class BIAX
             Runningcolumn = Runningcolumn + 1
             Prelocal = oXl.Sheets(sheet1).Cells(rowno + Runningcolumn, columnno).Value
         End While
-        maxcasenos(6) = SNo_cracklocal
+        maxcasenos(6) = maxsno
         ReDim Pcrack_IRC(maxcasenos(6))
         ReDim MLcrack_IRC(maxcasenos(6))
         ReDim MTcrack_IRC(maxcasenos(6))

@@ -304,7 +304,7 @@ Partial Public Class Base_Pressure
         Dim expression As Double
         Dim Check As Double
         Dim p2step, p2row, p2column As Integer
-        Dim SNo As Integer
+        Dim SNo, maxsno As Integer
         ' Case numbers index these arrays directly, so they must lie in 0..1000.
         Dim Pini(1000), MLini(1000), MTini(1000) As Double
 
@@ -319,6 +319,7 @@ Partial Public Class Base_Pressure
             ' Rows are read until the number column is 0 or empty.
             Do Until expression = 0
                 SNo = expression
+                If SNo > maxsno Then maxsno = SNo
                 Pini(SNo) = .Cells(p2row + p2step, p2column + 1).value
                 MLini(SNo) = .Cells(p2row + p2step, p2column + 2).value
                 MTini(SNo) = .Cells(p2row + p2step, p2column + 3).value
@@ -336,8 +337,9 @@ Partial Public Class Base_Pressure
 
         End With
 
-        ' The last row's number becomes the case count, so cases must be numbered 1..n with the
-        ' largest last. A number in 1..n that was not listed runs with zero loads.
+        ' The largest number read becomes the case count. A number in 1..n that was not listed
+        ' runs with zero loads.
+        SNo = maxsno
         maxcasenos(1) = SNo
         ReDim Pcase(SNo, 2)
         ReDim MLcase(SNo, 2)
