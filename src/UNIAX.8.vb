@@ -318,13 +318,13 @@ Partial Public Class UNIAX
         For k = 1 To (nextcoord(0, 0) - 1)
             x1 = nextcoord(k, 2)
             x2 = nextcoord(k + 1, 2)
-            If (alim <= x1 And alim > x2) Then
+            If (alim < x1 And alim > x2) Then
                 y1 = (nextcoord(k, 1))
                 y2 = (nextcoord(k + 1, 1))
                 y(l) = y1 + (y2 - y1) * (alim - x1) / (x2 - x1)
                 l = l + 1
             End If
-            If (alim > x1 And alim <= x2) Then
+            If (alim > x1 And alim < x2) Then
                 y1 = (nextcoord(k, 1))
                 y2 = (nextcoord(k + 1, 1))
                 y(l) = y1 + (y2 - y1) * (alim - x1) / (x2 - x1)
