@@ -309,7 +309,7 @@ Public Class Graphic
                     Next
                     ' With "Both", the minimum envelope also feeds the range, so both curves share
                     ' one scale.
-                    If combdispoption = "Both" And loadcasetodisp >= 1000 Then
+                    If combdispoption = "Both" And loadcasetodisp > 1000 Then
                         Dim temp As Integer
                         temp = StrAnalysis.breakedelempart(StrAnalysis.exelement(i), 0)
                         For p = 1 To temp

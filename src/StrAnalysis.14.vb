@@ -49,7 +49,7 @@ Partial Public Class StrAnalysis
                 If (smin = 0) Then smin = smul
                 ' Load case ranges must end within maximumloadcasenos, and a start above the end
                 ' is rejected in either numbering.
-                If (smin < smul) Or (smin > maximumloadcasenos And smul < 1000) Then
+                If (smin < smul) Or (smin > maximumloadcasenos And smul < 1001) Then
                     MsgBox("Provided Loadcase Limit is incorrect in row no. " & y + k)
                     Exit Sub
                 End If
@@ -59,7 +59,7 @@ Partial Public Class StrAnalysis
                     Exit Sub
                 End If
                 ' A range may not run from a load case into a combination.
-                If (smin > 1000 And smul < 1000) Then
+                If (smin > 1000 And smul < 1001) Then
                     MsgBox("Provided Loadcase Limit is incorrect. Either provide Combination No limits or Loadcase No limits in row no. " & y + k)
                     Exit Sub
                 End If

@@ -54,8 +54,8 @@ Partial Public Class StrAnalysis
                 combnofactor(comb_from, entryno) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2 * (loadfns - 1) + 4).Value
                 ' A number up to maximumloadcasenos is used directly as the last index of
                 ' finalforce, displacements, reaction and finalforcelink. Numbers above it and
-                ' below 1000 have no results, so they are reported and dropped.
-                If loadcaseno > maximumloadcasenos And loadcaseno < 1000 Then
+                ' up to 1000 have no results, so they are reported and dropped.
+                If loadcaseno > maximumloadcasenos And loadcaseno < 1001 Then
                     MsgBox(" Load Case No " & loadcaseno & " used in Combination No " & combindexno(comb_from) & " does not exist.")
                     combfactor(comb_from, entryno) = 0
                     combnofactor(comb_from, entryno) = 0.0
@@ -117,7 +117,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     ' An Add combination writes the same sum into all twelve
@@ -149,9 +149,9 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        ' Numbers below 1000 are load cases read from the analysis results.
+                        ' Numbers up to 1000 are load cases read from the analysis results.
                         ' Anything else is a combination, looked up through combinvindex.
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             ' The first entry of an envelope seeds all twelve slots with its
                             ' factored values, so later entries are compared against a real case
                             ' and not against the zeros left by ReDim.
@@ -296,7 +296,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combdisplacements(i, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * displacements(i, loadcomp, combfactor(comb_from, loadfns))
@@ -316,7 +316,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
@@ -398,7 +398,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combreaction(i, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * reaction(i, loadcomp, combfactor(comb_from, loadfns))
@@ -418,7 +418,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
@@ -498,7 +498,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combforcelink(i, 1, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * finalforcelink(i, 1, loadcomp, combfactor(comb_from, loadfns))
@@ -520,7 +520,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
