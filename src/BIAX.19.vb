@@ -14,6 +14,7 @@ Partial Public Class BIAX
     Public Sub stress_strain_curve_concrete_display()
 
         ' / ________________ Initial setups_______________________\
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim iplotmin, iplotmax, iplotymin, j, k As Integer
         Dim ichosen As String
@@ -210,7 +211,11 @@ Partial Public Class BIAX
         g2.DrawString("Concrete Stress Strain Curve", fontstringmain, Brushes.Black, CType(bounding_box_point1, PointF), drawFormat)
 
 
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmp
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+        brush.Dispose()
+        g2.Dispose()
     End Sub
     ''' <summary>
     ''' This plots both steel curves on one pair of axes. The compression points share the positive
@@ -219,6 +224,7 @@ Partial Public Class BIAX
     Public Sub stress_strain_curve_steel_display()
 
         ' / ________________ Initial setups_______________________\
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim ichosen, iplotmin, iplotmax, iplotymin, j, k As Integer
         Dim ymin As Single = 1000000000
@@ -408,7 +414,11 @@ Partial Public Class BIAX
         g2.DrawString("Reinf. Steel Stress Strain Curve", fontstringmain, Brushes.Black, CType(bounding_box_point1, PointF), drawFormat)
 
 
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmp
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+        brush.Dispose()
+        g2.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDoubleClick
