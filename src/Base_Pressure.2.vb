@@ -49,7 +49,10 @@ Partial Public Class Base_Pressure
         gr.DrawString("Cross-Section", fontstringmain, Brushes.Black, 10, 10, drawFormat)
         gr.DrawString("Area : " & Format(area, "0.000") & " m²", fontstring, Brushes.Black, 10, 40, drawFormat)
         gr.DrawString("Centroid : (" & Format(cgx * 1000, "0") & ", " & Format(cgy * 1000, "0") & ") mm", fontstring, Brushes.Black, 10, 60, drawFormat)
+        gr.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bm
+        If oldimage IsNot Nothing Then oldimage.Dispose()
         old_modifier = overall_magnifier
         prevent_scrolling = False
     End Sub
@@ -111,7 +114,10 @@ Partial Public Class Base_Pressure
         gr.DrawString("P : " & Pcase(c, 1) & " kN,  ML : " & MLcase(c, 1) & " kNm,  MT : " & MTcase(c, 1) & " kNm", fontstring, Brushes.Black, 10, 40, drawFormat)
         gr.DrawString("NA : " & naText & ",  Theta : " & Format(Resulttheta(c), "0.00") & "°,  Contact Area : " & Format(Concrete_area_out(c), "0.000") & " m²", fontstring, Brushes.Black, 10, 60, drawFormat)
         gr.DrawString("Max Pressure : " & Format(maxpressure, "0.000") & " N/mm²  (at each vertex, No : pressure)", fontstring, Brushes.Black, 10, 80, drawFormat)
+        gr.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bm
+        If oldimage IsNot Nothing Then oldimage.Dispose()
         old_modifier = overall_magnifier
         prevent_scrolling = False
     End Sub

@@ -469,7 +469,10 @@ Public Class Graphic
             Next
         End If
 
+        buff.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = backBmp
+        If oldimage IsNot Nothing Then oldimage.Dispose()
 
     End Sub
 
@@ -868,7 +871,10 @@ Public Class Graphic
             End Select
         End If
 
+        buff.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = backBmp
+        If oldimage IsNot Nothing Then oldimage.Dispose()
     End Sub
     Private Sub Button12_Click(sender As System.Object, e As System.EventArgs) Handles Button12.Click
         isometricview()
@@ -1080,7 +1086,7 @@ Public Class Graphic
     ''' existing file. Then calls copytoexcel with the picture box size from the last freshdraw.
     ''' </summary>
     Sub pastesnapshottoexcel()
-        Dim backBmp As Bitmap = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+        Dim backBmp As Bitmap = Nothing
         Dim rect As Rectangle
         rect.Height = PictureBox1.Height
         rect.Width = PictureBox1.Width

@@ -38,7 +38,10 @@ Partial Public Class UNIAX
 
         graph.DrawString("Cross-Section - Case " & casenotoshow, fontstringmain, Brushes.Black, 10, 10)
 
+        graph.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmap
+        If oldimage IsNot Nothing Then oldimage.Dispose()
         old_modifier = overall_magnifier
         prevent_scrolling = False
     End Sub
@@ -122,7 +125,10 @@ Partial Public Class UNIAX
             graph.DrawString(MMuresult, fontstringmain, Brushes.Red, 10, 10 + lines.Length * 24)
         End If
 
+        graph.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
         PictureBox1.Image = bitmap
+        If oldimage IsNot Nothing Then oldimage.Dispose()
         old_modifier = overall_magnifier
         prevent_scrolling = False
     End Sub
