@@ -45,6 +45,23 @@ Public Class BasePressureTests
     End Sub
 
     <Fact>
+    Public Sub Both_moments_negative_converge_to_the_mirror_of_both_positive()
+        Using d As New Dialogs()
+            Dim o = Run(Sub(input)
+                            Dim c = input.Range("SDPBi_SLSStressstart")
+                            c.Offset(1, 2).Value = 100.0 : c.Offset(1, 3).Value = 200.0
+                            c.Offset(2, 2).Value = -100.0 : c.Offset(2, 3).Value = -200.0
+                        End Sub)
+            ' No "Not Able to Converge": the licence refusal is the only message.
+            Assert.All(d.Shown, Sub(s) Assert.StartsWith("Licensing Error", s))
+            ' Reversing both moments turns the result by 180 degrees: opposite corners swap.
+            Dim plus = Pressures(o, 1)
+            Near({plus(2), plus(3), plus(0), plus(1)}, Pressures(o, 2))
+            Assert.Equal(CDbl(o.Offset(1, 5).Value) + 180, CDbl(o.Offset(2, 5).Value), 1)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Custom_outline_equal_to_the_rectangle_gives_the_same_results()
         Using New Dialogs()
             Dim o = Run(Sub(input) input.Range("SDPBi_sectiontype").Value = "Custom")

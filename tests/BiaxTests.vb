@@ -129,6 +129,22 @@ Public Class BiaxTests
     End Sub
 
     <Fact>
+    Public Sub Stress_cases_listed_out_of_order_are_all_checked()
+        ' The sample's two stress cases numbered 2, 1: case 2 (300 kN, 60 and 20 kNm) comes
+        ' first and must not be dropped because the last row read is case 1.
+        Dim o = Run(Sub(s)
+                        OnlySection(s)
+                        s.Range("SDPBi_stresscheck").Value = "Yes"
+                        s.Range("SDPBi_SLSStressstart").Value = 2
+                        s.Range("SDPBi_SLSStressstart").Offset(1, 0).Value = 1
+                    End Sub)
+        Assert.Equal(1.0, Cell(o, "SDPBi_Outstart"))
+        Assert.Equal(2.0, Cell(o, "SDPBi_Outstart", 0, 1))
+        Assert.Equal(0.2656, Cell(o, "SDPBi_Outstart", 4, 1), 3)
+        Assert.Equal("OK", Cell(o, "SDPBi_Outstart", 11, 1))
+    End Sub
+
+    <Fact>
     Public Sub M_Mu_verdict_follows_the_ratio_divided_by_the_resistance_factor()
         ' Both cases lie at about 0.91 and 0.73 of the capacity; the given factors 0.8 and 0.9
         ' make the first 1.14 (NOT OK) and leave the second 0.81.

@@ -49,6 +49,30 @@ Public Class DxfForm1Tests
     End Sub
 
     <Fact>
+    Public Sub Outline_of_42_vertices_is_read_as_42_vertices_not_as_a_bulge()
+        ' A closed regular 42-gon, radius 300 mm: the vertex count 42 (group 90) must not be taken
+        ' for group code 42 (bulge).
+        Dim dxf As New List(Of String) From {"0", "SECTION", "2", "ENTITIES", "0", "LWPOLYLINE", "5", "A1", "100", "AcDbEntity",
+                                             "8", "0", "100", "AcDbPolyline", "90", "42", "70", "1", "43", "0.0"}
+        For k = 0 To 41
+            dxf.AddRange({"10", (300 * Math.Cos(2 * Math.PI * k / 42)).ToString("R", Globalization.CultureInfo.InvariantCulture),
+                          "20", (300 * Math.Sin(2 * Math.PI * k / 42)).ToString("R", Globalization.CultureInfo.InvariantCulture)})
+        Next
+        dxf.AddRange({"0", "ENDSEC", "0", "EOF"})
+        Dim file = Path.Combine(Path.GetDirectoryName(Workbooks.CopyOfSample("Section.dxf")), "Polygon42.dxf")
+        IO.File.WriteAllLines(file, dxf)
+        Dim start = TheProgram.Start ' the import writes its status there
+        Using d As New Dialogs()
+            Dim inicoord(500, 2), void_inicoord(500, 2), inireinfcoord(5000, 3) As Double
+            Dim endAnalysis As String = "", voidexists As Boolean, spanstart, spanend As Double
+            Assert.Equal(1, Helper.Import_a_dxf_New(file, "Import DXF", endAnalysis, voidexists, void_inicoord, inicoord, inireinfcoord, spanstart, spanend))
+            Assert.Equal(43.0, inicoord(0, 0))                                       ' 42 vertices, closed
+            Assert.Equal(21 * 0.09 * Math.Sin(2 * Math.PI / 42), Area(inicoord), 9) ' 0.28169 m²
+            Assert.Empty(d.Shown)                                                     ' no "Technical Error"
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Import_skips_bars_for_base_pressure_and_rejects_other_files()
         Dim file = Workbooks.CopyOfSample("Section.dxf")
         Dim inicoord(500, 2), void_inicoord(500, 2), temparr(1, 1) As Double

@@ -76,6 +76,15 @@ Public Class ProfileTendonTests
     End Sub
 
     <Fact>
+    Public Sub Without_tables_a_mirrored_pair_gets_no_prestress_line_for_a_copy_never_written()
+        Using New Dialogs()
+            Dim lines = RunTendons(Sub(s) s.Range("SDP_Use_Table_1").Value = "No")
+            Assert.DoesNotContain(lines, Function(l) l IsNot Nothing AndAlso l.Contains("T1_M"))
+            Assert.Contains(" T1, STRESS, Both, 1395000, 1395000, 1, PS", lines)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub A_tendon_whose_table_is_missing_is_reported_and_gets_no_profile()
         Using d As New Dialogs()
             Dim lines = RunTendons(Sub(s) s.Range("E19").Value = "P9")

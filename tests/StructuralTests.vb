@@ -79,6 +79,36 @@ Public Class StructuralTests
         End Using
     End Sub
 
+    ''' <summary>UDL w3 -5 on the outer quarter only (L1 0.75, L2 1), which ends where the last
+    ''' of the four parts ends: reaction 5 and moment 5 x 3.5, tip deflection
+    ''' w/(6EI) x integral of x^2(3L - x) over 3..4 = 0.0434375.</summary>
+    <Fact>
+    Public Sub Partial_UDL_ending_at_a_part_end_is_applied()
+        Using New Dialogs()
+            Run(Sub(input) input.Range("SDPELEMLOAD").Offset(1, 6).Value = 0.75)
+            Assert.Equal(5, Analysis.reaction(1, 3, 2), 6)
+            Assert.Equal(-17.5, Analysis.reaction(1, 5, 2), 6)
+            Assert.Equal(-0.0434375, Analysis.displacements(2, 3, 2), 6)
+        End Using
+    End Sub
+
+    ''' <summary>A point moment of 10 at L1 = 1/12, a third of the first part, where that part's
+    ''' start share n1 is 0: reaction -10 and tip deflection M·a(L - a/2)/EI.</summary>
+    <Fact>
+    Public Sub Point_moment_at_a_third_of_a_part_gives_finite_results()
+        Using New Dialogs()
+            Run(Sub(input)
+                    Dim row = input.Range("SDPELEMLOAD").Offset(1, 0)
+                    row.Offset(0, 4).Value = "Point Load"
+                    row.Offset(0, 6).Value = 1 / 12
+                    row.Offset(0, 10).Value = 0
+                    row.Offset(0, 12).Value = 10
+                End Sub)
+            Assert.Equal(-10, Analysis.reaction(1, 5, 2), 6)
+            Assert.Equal(-0.00638889, Analysis.displacements(2, 3, 2), 6)
+        End Using
+    End Sub
+
     ''' <summary>A prop under joint 2 settling 10 mm: the tip moves with it and the fixed end takes
     ''' 3EIδ/L³ and 3EIδ/L².</summary>
     <Fact>
