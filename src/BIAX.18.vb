@@ -376,12 +376,15 @@ Partial Public Class BIAX
     End Sub
 
     Public Sub pmchartdisplay()
+        If g IsNot Nothing Then g.Dispose()
         g = PictureBox1.CreateGraphics()
         Dim bm As New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim gr As Graphics
         gr = Graphics.FromImage(bm)
         Dim j, a As Integer
-        gr.FillRectangle(New SolidBrush(backgroundcolor), 0, 0, PictureBox1.Width, PictureBox1.Height)
+        Using bgBrush As New SolidBrush(backgroundcolor)
+            gr.FillRectangle(bgBrush, 0, 0, PictureBox1.Width, PictureBox1.Height)
+        End Using
         Dim pcross As Point
         Dim pcrossold As Point
         Dim xaxistopold As Point
@@ -496,9 +499,9 @@ Partial Public Class BIAX
         drawFormat.LineAlignment = StringAlignment.Near
         Dim depth As Integer
         ' The tick step is a seventh of MVRatioY rounded up to a hundred; with 3000 that is 500,
-        ' giving ticks from 500 to 3000.
+        ' giving ticks from 500 to 2500 below the axis end.
         depth = Truncate(MVRatioY / 7 / 100) * 100 + 100
-        For j = 1 To 6 Step 1
+        For j = 1 To Math.Min(6, (MVRatioY - 1) \ depth) Step 1
             ' From here a no longer holds the case index, which is why later lines use
             ' casenotoshow.
             a = depth * j
@@ -523,7 +526,7 @@ Partial Public Class BIAX
         drawFormat.LineAlignment = StringAlignment.Center
         ' The step is a twelfth of MVRatioX rounded up to 500; with 6000 that is 1000.
         depth = Truncate(MVRatioX / 12 / 500) * 500 + 500
-        For j = 1 To 11 Step 1
+        For j = 1 To Math.Min(11, (MVRatioX - 1) \ depth) Step 1
             a = depth * j
             crosscoor.X = xaxistopold.X
             ' (pcross.Y - xaxistopold.Y) / MVRatioX gives the same pixels per unit as the full
@@ -582,6 +585,9 @@ Partial Public Class BIAX
         gr.DrawString("Moment Angle : " & NMtheta(casenotoshow) & "°", fontstringmain, Brushes.Black, pcross, drawFormat)
         ' Drawing goes to an off-screen bitmap set as the image, so the chart is kept when the box
         ' repaints.
+        gr.Dispose()
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = bm
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 End Class

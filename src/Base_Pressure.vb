@@ -304,7 +304,7 @@ Partial Public Class Base_Pressure
         Dim expression As Double
         Dim Check As Double
         Dim p2step, p2row, p2column As Integer
-        Dim SNo As Integer
+        Dim SNo, maxsno As Integer
         ' Case numbers index these arrays directly, so they must lie in 0..1000.
         Dim Pini(1000), MLini(1000), MTini(1000) As Double
 
@@ -319,6 +319,7 @@ Partial Public Class Base_Pressure
             ' Rows are read until the number column is 0 or empty.
             Do Until expression = 0
                 SNo = expression
+                If SNo > maxsno Then maxsno = SNo
                 Pini(SNo) = .Cells(p2row + p2step, p2column + 1).value
                 MLini(SNo) = .Cells(p2row + p2step, p2column + 2).value
                 MTini(SNo) = .Cells(p2row + p2step, p2column + 3).value
@@ -336,8 +337,9 @@ Partial Public Class Base_Pressure
 
         End With
 
-        ' The last row's number becomes the case count, so cases must be numbered 1..n with the
-        ' largest last. A number in 1..n that was not listed runs with zero loads.
+        ' The largest number read becomes the case count. A number in 1..n that was not listed
+        ' runs with zero loads.
+        SNo = maxsno
         maxcasenos(1) = SNo
         ReDim Pcase(SNo, 2)
         ReDim MLcase(SNo, 2)
@@ -869,8 +871,8 @@ Partial Public Class Base_Pressure
             Dim prev_theta_change, parti_thet_change As Double
             prev_theta_change = 0
             ' Target angle minus the angle the trial produced. laterthetaforUMC returns -180..180
-            ' and initialtheta returns -90..270.
-            parti_thet_change = thetainitial - laterthetaforUMC()
+            ' and initialtheta returns -90..270, so the difference is taken within -180..180.
+            parti_thet_change = Math.IEEERemainder(thetainitial - laterthetaforUMC(), 360)
             ' Each step is this difference divided by 2^Temp_pos; the search ends when the step
             ' falls below 0.05 degrees. Example: a difference of 8 with Temp_pos 3 gives a step of
             ' 1.
@@ -883,7 +885,7 @@ Partial Public Class Base_Pressure
                     prev_theta_change = parti_thet_change / System.Math.Pow(2, Temp_pos)
 
                     Stressthroughstrain()
-                    parti_thet_change = thetainitial - laterthetaforUMC()
+                    parti_thet_change = Math.IEEERemainder(thetainitial - laterthetaforUMC(), 360)
                 Else : Temp_pos = Temp_pos + 1
                 End If
                 ' After ten halvings the case is reported as not converged, and the last trial's
@@ -2100,7 +2102,7 @@ Partial Public Class Base_Pressure
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
 
 
-        Dim bmp As Object = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+        Dim bmp As Object = Nothing
         Dim strPath As String
 
         Dim bounds As Rectangle

@@ -22,6 +22,7 @@ Partial Public Class StrAnalysis
         Dim combnofactor(1000, 100) As Single
         Dim combmethod(1000) As String
         Dim loadcaseno, combcolno, loadfns As Integer
+        Dim entryno As Integer
         Dim i, maxcomp As Integer
 
         rowc = oXl.Sheets(sheet1).Range("SDPCombination").Row 'Starting row for loadcasesinfo
@@ -37,6 +38,7 @@ Partial Public Class StrAnalysis
         ' not read.
         Do Until combindexno(comb_from) = 0 Or combname(comb_from) = ""
             loadfns = 1
+            entryno = 1
             combmethod(comb_from) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2).Value
             loadcaseno = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 3 + 2 * (loadfns - 1)).Value
             ' References to combinations are resolved through this map from index number to row
@@ -46,17 +48,17 @@ Partial Public Class StrAnalysis
             ' A blank or zero number cell ends this row's entries.
             Do Until loadcaseno = 0
 
-                combfactor(comb_from, loadfns) = loadcaseno
+                combfactor(comb_from, entryno) = loadcaseno
                 ' Entries run in pairs after the method column: number, then factor. Example:
                 ' entry 2 reads its number from colc + 5 and its factor from colc + 6.
-                combnofactor(comb_from, loadfns) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2 * (loadfns - 1) + 4).Value
+                combnofactor(comb_from, entryno) = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 2 * (loadfns - 1) + 4).Value
                 ' A number up to maximumloadcasenos is used directly as the last index of
                 ' finalforce, displacements, reaction and finalforcelink. Numbers above it and
-                ' below 1000 have no results, so they are reported and dropped.
-                If loadcaseno > maximumloadcasenos And loadcaseno < 1000 Then
+                ' up to 1000 have no results, so they are reported and dropped.
+                If loadcaseno > maximumloadcasenos And loadcaseno < 1001 Then
                     MsgBox(" Load Case No " & loadcaseno & " used in Combination No " & combindexno(comb_from) & " does not exist.")
-                    combfactor(comb_from, loadfns) = 0
-                    combnofactor(comb_from, loadfns) = 0.0
+                    combfactor(comb_from, entryno) = 0
+                    combnofactor(comb_from, entryno) = 0.0
                 End If
 
                 ' Numbers above 1000 name other combinations by index number. Only an index larger
@@ -65,9 +67,10 @@ Partial Public Class StrAnalysis
                 ' row further down would still hold zeros when read.
                 If loadcaseno > 1000 And loadcaseno > combindexno(comb_from - 1) Then
                     MsgBox(" Combination No " & loadcaseno & " used in Combination No " & combindexno(comb_from) & " does not exist.")
-                    combfactor(comb_from, loadfns) = 0
-                    combnofactor(comb_from, loadfns) = 0.0
+                    combfactor(comb_from, entryno) = 0
+                    combnofactor(comb_from, entryno) = 0.0
                 End If
+                If combfactor(comb_from, entryno) <> 0 Then entryno = entryno + 1
                 loadfns = loadfns + 1
 
                 loadcaseno = oXl.Sheets(sheet1).Cells(rowc + comb_from, colc + 3 + 2 * (loadfns - 1)).Value
@@ -114,7 +117,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     ' An Add combination writes the same sum into all twelve
@@ -146,9 +149,9 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        ' Numbers below 1000 are load cases read from the analysis results.
+                        ' Numbers up to 1000 are load cases read from the analysis results.
                         ' Anything else is a combination, looked up through combinvindex.
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             ' The first entry of an envelope seeds all twelve slots with its
                             ' factored values, so later entries are compared against a real case
                             ' and not against the zeros left by ReDim.
@@ -293,7 +296,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combdisplacements(i, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * displacements(i, loadcomp, combfactor(comb_from, loadfns))
@@ -313,7 +316,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
@@ -395,7 +398,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combreaction(i, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * reaction(i, loadcomp, combfactor(comb_from, loadfns))
@@ -415,7 +418,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
@@ -495,7 +498,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Add" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             For loadcomp = 1 To 6
                                 For maxcomp = 1 To 12
                                     combforcelink(i, 1, loadcomp, maxcomp, comb_from) += combnofactor(comb_from, loadfns) * finalforcelink(i, 1, loadcomp, combfactor(comb_from, loadfns))
@@ -517,7 +520,7 @@ Partial Public Class StrAnalysis
                 If combmethod(comb_from) = "Envelope" Then
                     loadfns = 1
                     Do While combfactor(comb_from, loadfns) <> 0
-                        If combfactor(comb_from, loadfns) < 1000 Then
+                        If combfactor(comb_from, loadfns) < 1001 Then
                             If loadfns = 1 Then
                                 For loadcomp = 1 To 6
                                     For maxcomp = 1 To 12
