@@ -2054,11 +2054,11 @@ Partial Public Class Base_Pressure
 
             gbSelectcase.Visible = False
 
-            ' The check view is hidden and unchecked before redrawing, so refreshBIAX draws only
+            ' The check view is hidden and unchecked before redrawing, so refreshBase_Pressure draws only
             ' the section. It is offered again only if the check ran.
             RadioButton2.Visible = False
             RadioButton2.Checked = False
-            refreshBIAX()
+            refreshBase_Pressure()
             If base_pressure_checkyesno = "Yes" Then
                 RadioButton2.Visible = True
             End If
@@ -2083,9 +2083,9 @@ Partial Public Class Base_Pressure
     End Sub
     Private Sub cmbStresscheck_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSelectcase.SelectedIndexChanged
         reset_scrolling()
-        refreshBIAX()
+        refreshBase_Pressure()
     End Sub
-    Sub refreshBIAX()
+    Sub refreshBase_Pressure()
         Cursor = Cursors.WaitCursor
         ' Val returns 0 for empty or non-numeric text; only the upper bound is checked below.
         casenotoshow = Val(cmbSelectcase.Text)
@@ -2147,24 +2147,24 @@ Partial Public Class Base_Pressure
         My.Settings.Save()
 
     End Sub
-    Private Sub BIAX_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Base_Pressure_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         backgroundcolor = Color.White
         chbSaveExcel.Checked = My.Settings.Biax_SaveExcel
         chbSaveClipboard.Checked = My.Settings.Biax_saveclipboard
         chbSaveFolder.Checked = My.Settings.Biax_savefolder
         reset_scrolling()
     End Sub
-    Private Sub BIAX_ResizeBegin(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.ResizeBegin
+    Private Sub Base_Pressure_ResizeBegin(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.ResizeBegin
         bmp_temp = PictureBox1.Image
         temp_height = PictureBox1.Height
         temp_width = PictureBox1.Width
         resizing = "Yes"
     End Sub
-    Private Sub BIAX_ResizeEnd(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.ResizeEnd
+    Private Sub Base_Pressure_ResizeEnd(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.ResizeEnd
         resizing = "Done"
         ' ResizeEnd also follows a plain move, so redraw only when the picture box size changed.
         If temp_height <> PictureBox1.Height Or temp_width <> PictureBox1.Width Then
-            refreshBIAX()
+            refreshBase_Pressure()
         End If
 
     End Sub
@@ -2174,7 +2174,7 @@ Partial Public Class Base_Pressure
             Exit Sub
         End If
         reset_scrolling()
-        refreshBIAX()
+        refreshBase_Pressure()
     End Sub
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
 
@@ -2314,7 +2314,7 @@ Partial Public Class Base_Pressure
             End If
 
 
-            refreshBIAX()
+            refreshBase_Pressure()
         End If
 
         If e.Button = Windows.Forms.MouseButtons.Middle Then
@@ -2340,7 +2340,7 @@ Partial Public Class Base_Pressure
             focus_point.X = old_focus_point.X - ((m_PanEndPoint.X - m_PanStartPoint.X) * (old_modifier + 1))
             focus_point.Y = old_focus_point.Y - ((m_PanEndPoint.Y - m_PanStartPoint.Y) * (old_modifier + 1))
 
-            refreshBIAX()
+            refreshBase_Pressure()
 
             '_______________________________________________________________
 
@@ -2387,7 +2387,7 @@ Partial Public Class Base_Pressure
             focus_point.X = focus_point.X * (old_modifier + 1) + (old_focus_point.X - PictureBox1.Width * (old_modifier + 1) * 0.5)
             focus_point.Y = focus_point.Y * (old_modifier + 1) + (old_focus_point.Y - PictureBox1.Height * (old_modifier + 1) * 0.5)
 
-            refreshBIAX()
+            refreshBase_Pressure()
 
         End If
     End Sub
@@ -2407,7 +2407,7 @@ Partial Public Class Base_Pressure
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         reset_scrolling()
-        refreshBIAX()
+        refreshBase_Pressure()
     End Sub
 
 End Class

@@ -4,7 +4,7 @@ Partial Public Class UNIAX
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub BIAX_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UNIAX_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         backgroundcolor = Color.White
         chbSaveExcel.Checked = My.Settings.Uniax_SaveExcel
@@ -12,20 +12,20 @@ Partial Public Class UNIAX
         chbSaveFolder.Checked = My.Settings.uniax_savefolder
     End Sub
 
-    Private Sub BIAX_ResizeBegin(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeBegin
+    Private Sub UNIAX_ResizeBegin(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeBegin
         bmp_temp = PictureBox1.Image
         temp_height = PictureBox1.Height
         temp_width = PictureBox1.Width
         resizing = "Yes"
     End Sub
 
-    Private Sub BIAX_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
+    Private Sub UNIAX_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
         resizing = "Done"
         ' ResizeBegin and ResizeEnd also fire when the window is only moved, so a redraw happens
         ' only if the picture size changed.
         If temp_height = PictureBox1.Height And temp_width = PictureBox1.Width Then
         Else
-            refreshBIAX()
+            refreshUNIAX()
         End If
     End Sub
 
@@ -41,7 +41,7 @@ Partial Public Class UNIAX
     Private Sub cmbSelectcase_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSelectcase.SelectedIndexChanged
         ' A new case starts at the default view instead of the previous case's zoom.
         Reset_scrolling()
-        refreshBIAX()
+        refreshUNIAX()
     End Sub
     Private Sub chbShowTendon_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chbShowTendon.CheckedChanged
 
@@ -55,7 +55,7 @@ Partial Public Class UNIAX
             chbShowTendonNo.Visible = False
         End If
 
-        refreshBIAX()
+        refreshUNIAX()
     End Sub
     Private Sub chbShowTendonNo_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chbShowTendonNo.CheckedChanged
         If chbShowTendonNo.Checked = True Then
@@ -63,7 +63,7 @@ Partial Public Class UNIAX
         Else
             show_tendonno = False
         End If
-        refreshBIAX()
+        refreshUNIAX()
     End Sub
     Private Sub chbShowReinf_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chbShowReinf.CheckedChanged
         If chbShowReinf.Checked = True Then
@@ -71,7 +71,7 @@ Partial Public Class UNIAX
         Else
             show_reinf = False
         End If
-        refreshBIAX()
+        refreshUNIAX()
     End Sub
     Private Sub RadioButton9_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton9.CheckedChanged
         ' Curve display has no zoom or pan. This flag is set whether the button is being checked
@@ -112,7 +112,7 @@ Partial Public Class UNIAX
         ' A right double-click is a shortcut for the same reset as Button2.
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Reset_scrolling()
-            refreshBIAX()
+            refreshUNIAX()
         End If
 
     End Sub
@@ -270,7 +270,7 @@ Partial Public Class UNIAX
                     overall_magnifier = (overall_magnifier + 1) * crop_width / PictureBox1.Width - 1
                 End If
 
-                refreshBIAX()
+                refreshUNIAX()
             End If
             If e.Button = Windows.Forms.MouseButtons.Middle Then
                 scrolling = True
@@ -296,7 +296,7 @@ Partial Public Class UNIAX
                 focus_point.X = old_focus_point.X - (m_PanEndPoint.X - m_PanStartPoint.X) * (old_modifier + 1)
                 focus_point.Y = old_focus_point.Y - (m_PanEndPoint.Y - m_PanStartPoint.Y) * (old_modifier + 1)
 
-                refreshBIAX()
+                refreshUNIAX()
                 PictureBox1.Cursor = Cursors.Cross
 
                 m_PanEndPoint = e.Location
@@ -336,14 +336,14 @@ Partial Public Class UNIAX
                 focus_point.Y = crop_height * 0.5 + m_PanEndPoint.Y * (1 - (1 - numberOfTextLinesToMove / 100))
                 focus_point.X = focus_point.X * (old_modifier + 1) + (old_focus_point.X - PictureBox1.Width * (old_modifier + 1) * 0.5)
                 focus_point.Y = focus_point.Y * (old_modifier + 1) + (old_focus_point.Y - PictureBox1.Height * (old_modifier + 1) * 0.5)
-                refreshBIAX()
+                refreshUNIAX()
             End If
         End If
 
     End Sub
     ''' <summary>
     ''' The factor overall_magnifier + 1 is 1 here, which is the full view centred on the picture
-    ''' box. Call this before refreshBIAX so the redraw uses the reset state.
+    ''' box. Call this before refreshUNIAX so the redraw uses the reset state.
     ''' </summary>
     Public Sub Reset_scrolling()
         overall_magnifier = 0
@@ -359,7 +359,7 @@ Partial Public Class UNIAX
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Reset_scrolling()
-        refreshBIAX()
+        refreshUNIAX()
     End Sub
 
 End Class

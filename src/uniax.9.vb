@@ -549,7 +549,7 @@ Partial Public Class UNIAX
         initial_display = True
 
 
-        ' Set to "1" so that refreshBIAX starts on case 1.
+        ' Set to "1" so that refreshUNIAX starts on case 1.
         cmbSelectcase.Text = 1
         gbSelectcase.Visible = True
 
@@ -586,7 +586,7 @@ Partial Public Class UNIAX
             RadioButton4.Visible = False
             RadioButton9.Visible = False
 
-            refreshBIAX()
+            refreshUNIAX()
 
             If UMCyesno = "Yes" Then
                 RadioButton4.Visible = True
@@ -622,7 +622,7 @@ Partial Public Class UNIAX
         End If
     End Sub
 
-    Sub refreshBIAX()
+    Sub refreshUNIAX()
 
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
