@@ -29,7 +29,7 @@ Partial Public Class BIAX
         ' value skips all the steps after it.
         EndAnalysis = "Run"
         stress_strain_curve_read = False
-        phi = 3.141592653589793
+        phi = Math.PI
         sheet1 = Start.input_sheet                                                                 'sheet name from which input is read
         sheet2 = Start.output_sheet                                                                'sheet in which output is written
 

@@ -29,7 +29,7 @@ Partial Public Class UNIAX
 
         EndAnalysis = "Run"
 
-        phi = 3.1415926535897931
+        phi = Math.PI
 
         sheet1 = Start.input_sheet    ' Defing the input sheet
         sheet2 = Start.output_sheet   ' Defining the output sheet
