@@ -2,8 +2,9 @@ Imports ClosedXML.Excel
 
 ''' <summary>
 ''' Older input files: startanalysis reads the version after the label in Analysistype and runs the
-''' module's upgrade steps (Start.5 to Start.12) before the licence check. Each old file is a copy of
-''' the Samples template with what the steps create taken out and the old version set.
+''' module's upgrade steps (the Start.Upgrade* files and Start.ReportGeneration) before the licence
+''' check. Each old file is a copy of the Samples template with what the steps create taken out and
+''' the old version set.
 ''' </summary>
 Public Class UpgradeTests
 
