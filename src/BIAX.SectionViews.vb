@@ -29,10 +29,7 @@ Partial Public Class BIAX
             "Area of Reinforcement = " & Format(reinfareafordisp * 1000000, "0") & " mm²",
             "No. of Bars = " & reinfcoord(0, 0) & " (largest " & max_reinf_dia & " mm)",
             "Centroid (+) = " & Format(CGX * 1000, "0.0") & ", " & Format(CGY * 1000, "0.0") & " mm"})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -56,10 +53,7 @@ Partial Public Class BIAX
             "Compression Steel Stress = " & Format(SigmaSC, "0.00") & " MPa (limit " & PScompsteel & ")",
             "Tension Steel Stress = " & Format(-1 * SigmaST, "0.00") & " MPa (limit " & PStensteel & ")",
             "Result : " & MMuresult})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -92,10 +86,7 @@ Partial Public Class BIAX
             "acr = " & Format(finalacr * 1000, "0.0") & " mm (○)",
             "Crack Width = " & Format(CrackResultcrack24(casenotoshow), "0.000") & " mm (Allowed " & crack & " mm)",
             "Result : " & verdict})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -131,10 +122,7 @@ Partial Public Class BIAX
             "Crack Spacing = " & Format(IRC_CrackResult_crackspacing(c), "0.0") & " mm",
             "Crack Width = " & Format(IRC_CrackResult_crackwidth(c), "0.000") & " mm (Allowed " & crack_IRC & " mm)",
             "Result : " & verdict})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -162,10 +150,7 @@ Partial Public Class BIAX
             "Resistance Factor = " & Format(resist, "0.000"),
             "M/Mu = " & Format((MT ^ 2 + ML ^ 2) ^ 0.5 / (resist * Mu), "0.000"),
             "Result : " & MMuresult})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -187,10 +172,7 @@ Partial Public Class BIAX
             "(ML/MuL)^αn = " & Format((MLUMC(c) / UMC2resultMLU(c)) ^ UMC2resultan(c), "0.000") & ", (MT/MuT)^αn = " & Format((MTUMC(c) / UMC2resultMTU(c)) ^ UMC2resultan(c), "0.000"),
             "Sum = " & Format(lhs, "0.000"),
             "Result : " & MMuresult})
-        gr.Dispose()
-        Dim oldimage As Image = PictureBox1.Image
-        PictureBox1.Image = bmp
-        If oldimage IsNot Nothing Then oldimage.Dispose()
+        show_picture(bmp, gr)
     End Sub
 
     ''' <summary>
@@ -281,6 +263,16 @@ Partial Public Class BIAX
         Next
         Return pts
     End Function
+
+    ''' <summary>
+    ''' Puts the drawn bitmap in the picture box, releasing its graphics and the picture it replaces.
+    ''' </summary>
+    Private Sub show_picture(ByVal bmp As Bitmap, ByVal gr As Graphics)
+        gr.Dispose()
+        Dim oldimage As Image = PictureBox1.Image
+        PictureBox1.Image = bmp
+        If oldimage IsNot Nothing Then oldimage.Dispose()
+    End Sub
 
     ''' <summary>
     ''' The title and the lines of a view at the top left; a NOT OK line in red.
