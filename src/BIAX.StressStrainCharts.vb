@@ -42,11 +42,12 @@ Partial Public Class BIAX
         For i = 0 To nc - 1
             stressenv(i, 2) = strainconc(i + 1)
             stressenv(i, 1) = stressconc(i + 1)
+            ymax = Math.Max(ymax, stressenv(i, 1))
         Next
 
-        ' The axis extents are taken from the last point of the curve only.
+        ' The x axis runs to the last strain of the curve and the y axis to its highest stress,
+        ' which a curve falling past its peak holds before its last point.
         Dim xmax As Single = stressenv(nc - 1, 2)
-        ymax = stressenv(nc - 1, 1)
         ymin = 0
 
         ' iplotmin is the end value of the x axis: 20% past the last strain, truncated. For

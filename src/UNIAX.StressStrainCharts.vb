@@ -30,12 +30,12 @@ Partial Public Class UNIAX
         For i = 0 To M - 1 Step 1
             XYline(i, 2) = strainconc(i + 1)
             XYline(i, 1) = stressconc(i + 1)
+            YMAX = Math.Max(YMAX, XYline(i, 1))
         Next
 
-        ' The axes are sized from the last point only, so each curve must end at its largest
-        ' strain and stress.
+        ' The x axis is sized from the last point, so each curve must end at its largest strain.
+        ' The y axis is sized from the highest stress, which a falling curve holds before its end.
         Dim XMAX As Single = XYline(M - 1, 2)
-        YMAX = XYline(M - 1, 1)
 
 
         YMIN = 0

@@ -256,6 +256,32 @@ Public Class BiaxTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub A_concrete_curve_falling_past_its_peak_is_drawn_inside_the_chart()
+        Run(Sub(s)
+                OnlySection(s)
+                s.Range("SDPBi_UMCcheck").Value = "Yes"
+                s.Range("SDPBi_ConcreteCurve").Value = "Custom"
+                ' No. | (range) | strain | stress: up to 30 MPa at 2, down to 20 MPa at 4.
+                Fill(s.Range("SDPBi_UMCConcStrStr").Offset(0, -1), {1, 0, 0, 0}, {2, 0, 1, 20}, {3, 0, 2, 30}, {4, 0, 4, 20})
+            End Sub)
+        Dim b = Struct_Assist.My.MyProject.Forms.BIAX
+        Using New Dialogs()
+            b.Show()
+            b.biaxgraphical()
+            b.RadioButton9.Checked = True
+            b.cmbSelectcase.SelectedItem = "Concrete"
+            ' The chart's box starts 5% down the picture; the curve (red) stays below its top.
+            Dim shot = CType(b.PictureBox1.Image, Drawing.Bitmap)
+            For y = 0 To CInt(shot.Height * 0.05) - 2
+                For x = 0 To shot.Width - 1
+                    Assert.NotEqual(Drawing.Color.Red.ToArgb(), shot.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            b.Close()
+        End Using
+    End Sub
+
     ''' <summary>A fingerprint of the picture: every 5th pixel.</summary>
     Private Shared Function Pixels(b As BIAX) As String
         Dim bmp = CType(b.PictureBox1.Image, Drawing.Bitmap)

@@ -57,6 +57,34 @@ Public Class UniaxTests
         Assert.Equal("NOT OK", run.Results(2).Verdict)
     End Sub
 
+    <Fact>
+    Public Sub A_concrete_curve_falling_past_its_peak_is_drawn_inside_the_chart()
+        Dim s = Workbooks.OpenInStart(Workbooks.CopyOfSample("Uniaxial.xlsx")).oXl.Sheets("INPUT")
+        s.Range("SDPBi_ConcreteCurve").Value = "Custom"
+        ' No. | (range) | strain | stress: up to 30 MPa at 2, down to 20 MPa at 4.
+        Dim r = s.Range("SDPBi_UMCConcStrStr")
+        For Each p In {({1, 0, 0}), ({2, 1, 20}), ({3, 2, 30}), ({4, 4, 20})}
+            r.Offset(p(0) - 1, -1).Value = p(0)
+            r.Offset(p(0) - 1, 1).Value = p(1)
+            r.Offset(p(0) - 1, 2).Value = p(2)
+        Next
+        Dim uniax = Struct_Assist.My.MyProject.Forms.UNIAX
+        Using New Dialogs()
+            uniax.designstart()
+            uniax.Show()
+            uniax.uniaxgraphical()
+            uniax.RadioButton9.Checked = True
+            uniax.cmbSelectcase.SelectedItem = "Concrete"
+            ' The chart's box starts 5% down the picture; the curve (red) stays below its top.
+            Dim shot = CType(uniax.PictureBox1.Image, Bitmap)
+            For y = 0 To CInt(shot.Height * 0.05) - 2
+                For x = 0 To shot.Width - 1
+                    Assert.NotEqual(Color.Red.ToArgb(), shot.GetPixel(x, y).ToArgb())
+                Next
+            Next
+        End Using
+    End Sub
+
     Private Shared Sub Raise(control As Control, name As String, args As EventArgs)
         GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {args})
     End Sub
